@@ -4,6 +4,15 @@ Imports System.Runtime.InteropServices
 Partial Public Class fObserver
   Inherits System.Windows.Forms.Form
 
+  Private recordstatistics As cRecstatRow() = New cRecstatRow() {}
+  Private recordcontext As Integer
+  Private recordactualindex As Integer
+  Private recordactualhour As Integer
+  Private eventsfirstdate As Date
+  Private eventsfirststamp As Long
+  Private eventslaststamp As Long
+  Private mediatimeresolution As UInteger
+
   ' ##################################
   ' Rights Distribution
   ' ##################################

@@ -1,6 +1,55 @@
 Partial Class fObserver
     Inherits System.Windows.Forms.Form
 
+    Public Sub New()
+        MyBase.New()
+        'This call is required by the Windows Form Designer.
+        InitializeComponent()
+    End Sub
+
+    'Form overrides dispose to clean up the component list.
+    Protected Overloads Overrides Sub Dispose(ByVal disposing As Boolean)
+        MyBase.Dispose(disposing)
+    End Sub
+
+    Friend WithEvents MainMenu1 As System.Windows.Forms.MainMenu
+    Friend WithEvents Main0 As System.Windows.Forms.MenuItem
+    Friend WithEvents Main1 As System.Windows.Forms.MenuItem
+    Friend WithEvents MenuItem2 As System.Windows.Forms.MenuItem
+    Friend WithEvents MenuItem3 As System.Windows.Forms.MenuItem
+    Friend WithEvents panelwelcome As System.Windows.Forms.Panel
+    Friend WithEvents PictureBox1 As System.Windows.Forms.PictureBox
+    Friend WithEvents PictureBox2 As System.Windows.Forms.PictureBox
+    Friend WithEvents PictureBox3 As System.Windows.Forms.PictureBox
+    Friend WithEvents Label1 As System.Windows.Forms.Label
+    Friend WithEvents Label2 As System.Windows.Forms.Label
+    Friend WithEvents Label8 As System.Windows.Forms.Label
+    Friend WithEvents panelvideoliveptz As System.Windows.Forms.Panel
+    Friend WithEvents panelvideoliveoutput As System.Windows.Forms.Panel
+    Friend WithEvents Button3 As System.Windows.Forms.Button
+    Friend WithEvents Button4 As System.Windows.Forms.Button
+    Friend WithEvents Button5 As System.Windows.Forms.Button
+    Friend WithEvents Button6 As System.Windows.Forms.Button
+    Friend WithEvents Button7 As System.Windows.Forms.Button
+    Friend WithEvents UcImageButton1 As mobserver.ucImageButton
+    Friend WithEvents UcImageButton2 As mobserver.ucImageButton
+    Friend WithEvents ComboBox1 As System.Windows.Forms.ComboBox
+    Friend WithEvents NumericUpDown1 As System.Windows.Forms.NumericUpDown
+    Friend WithEvents NumericUpDown2 As System.Windows.Forms.NumericUpDown
+    Friend WithEvents TabControl1 As System.Windows.Forms.TabControl
+    Friend WithEvents Panel1 As System.Windows.Forms.Panel
+    Friend WithEvents Panel2 As System.Windows.Forms.Panel
+    Friend WithEvents panelvideorecordptz As System.Windows.Forms.Panel
+    Friend WithEvents panelvideorecordcontrol As System.Windows.Forms.Panel
+    Friend WithEvents dzoominimages1 As System.Windows.Forms.ImageList
+    Friend WithEvents dzoominimages2 As System.Windows.Forms.ImageList
+    Friend WithEvents dzoomoutimages1 As System.Windows.Forms.ImageList
+    Friend WithEvents dzoomoutimages2 As System.Windows.Forms.ImageList
+    Friend WithEvents mzoominimages1 As System.Windows.Forms.ImageList
+    Friend WithEvents mzoominimages2 As System.Windows.Forms.ImageList
+    Friend WithEvents mzoomoutimages1 As System.Windows.Forms.ImageList
+    Friend WithEvents mzoomoutimages2 As System.Windows.Forms.ImageList
+
     'NOTE: The following procedure is required by the Windows Form Designer
     'It can be modified using the Windows Form Designer.  
     'Do not modify it using the code editor.

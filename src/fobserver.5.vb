@@ -22,7 +22,7 @@ Partial Public Class fObserver
     ''' Kept index-aligned with ListBox1.Items, so entry n holds the raw stamp of list item n. Both
     ''' must be filled and cleared together.
     ''' </summary>
-    Private eventtimestamps As List(Of Int64)
+    Private eventtimestamps As New List(Of Int64)
     ''' <summary>
     ''' 0 means no audio is attached, 1 is audioreceiver, 2 is UcLiveViewer21 and 3 is
     ''' UcLiveViewer22. resetaudio decides what to close from this value.
@@ -33,7 +33,7 @@ Partial Public Class fObserver
     ''' Serves as a lock around audiorefuseflag and the player: WaitOne takes it and Set gives it
     ''' back. It must start signalled, or the first WaitOne blocks for good.
     ''' </summary>
-    Private audiohandle As AutoResetEvent
+    Private audiohandle As New AutoResetEvent(True)
     Private attachedaudio As Boolean
     Private attachedptz As Boolean
     Private attachedoutputs As Boolean
