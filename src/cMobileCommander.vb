@@ -139,7 +139,7 @@ Public Class cMobileCommander
     ''' </summary>
     Public Shared Function EncodeFrame(ByVal crypt As cCrypt, ByVal fields() As String) As Byte()
         Dim text() As Byte = System.Text.Encoding.UTF8.GetBytes(AJoin(0, fields))
-        Dim padded((text.Length + 15) \ 16 * 16 - 1) As Byte
+        Dim padded(((text.Length + 15) \ 16) * 16 - 1) As Byte
         Buffer.BlockCopy(text, 0, padded, 0, text.Length)
         Dim body() As Byte = crypt.EncryptBlockData(padded, padded.Length)
         Dim frame(body.Length + 3) As Byte

@@ -21,10 +21,10 @@ Partial Public Class fObserver
     Private recordlimit As Integer
 
     ''' <summary>
-    ''' 0 list, 1 live, 2 setup, 3 record overview, 4 recorded playback. It is set only after the
-    ''' new view has opened.
+    ''' -1 none yet, 0 list, 1 live, 2 setup, 3 record overview, 4 recorded playback. It is set only
+    ''' after the new view has opened.
     ''' </summary>
-    Private actualcontents As Integer
+    Private actualcontents As Integer = -1
 
     Private audioplayer As cWavePlayer
 
@@ -279,8 +279,7 @@ Partial Public Class fObserver
         menuitemlive.Enabled = True
         menuitemlist.Enabled = True
         panellogin.Visible = False
-        ' actualcontents starts at 0, so this call returns at once unless another view is already
-        ' active.
+        ' actualcontents starts at -1 (no view yet), so this call shows the list.
         selectcontents(0, 0)
 
     End Sub
