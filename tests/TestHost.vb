@@ -160,7 +160,10 @@ Public Class cHost
     Public Sub SelectDevice(ByVal tag As Integer)
         For Each server As TreeNode In Tree().Nodes
             For Each device As TreeNode In server.Nodes
-                If CInt(device.Tag) = tag Then Tree().SelectedNode = device
+                If CInt(device.Tag) = tag Then
+                    server.Expand()
+                    Tree().SelectedNode = device
+                End If
             Next
         Next
     End Sub
