@@ -2,7 +2,7 @@
 # Builds everything (program, stand-ins, tests) into out/ and runs the tests under Mono and Xvfb.
 set -euo pipefail
 cd "$(dirname "$0")"
-dotnet build tests/mobserver.Tests.vbproj -nologo -v q
+dotnet build tests/mobserver.Tests.vbproj -nologo -v q -clp:ErrorsOnly
 gcc -shared -fPIC -O2 -Wall -o out/libcoredll.so stubs/native/coredll.c -lpthread
 gcc -shared -fPIC -O2 -Wall -o out/libmmtimer.so stubs/native/mmtimer.c
 run=()

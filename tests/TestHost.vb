@@ -31,6 +31,12 @@ Public Class cServerProcess
         End SyncLock
     End Function
 
+    Public Function Output() As String
+        SyncLock lines
+            Return String.Join(Environment.NewLine, lines)
+        End SyncLock
+    End Function
+
     Public Sub Push(ByVal line As String)
         process.StandardInput.WriteLine(line)
         process.StandardInput.Flush()
