@@ -118,6 +118,7 @@ Partial Public Class fObserver
     Private Sub attachaudio()
         audioplayer = New cWavePlayer
         audioplayer.Open()
+        audioreceiver = New cAudioReceiver
 
     End Sub
 

@@ -155,7 +155,7 @@ Module mServer
                 If link IsNot Nothing Then
                     link.streaming = True
                     Dim stream As Integer = CInt(values(8))
-                    Dim worker As New Thread(Sub() streamlive(client, link, CShort(values(6)), stream, CInt(values(9)), stream = 2, stream <> 2 And values(10) <> "1"))
+                    Dim worker As New Thread(Sub() streamlive(client, link, CShort(values(6)), CInt(values(9)), stream = 2, stream <> 2 And values(10) <> "1"))
                     worker.IsBackground = True
                     worker.Start()
                 End If
@@ -221,15 +221,15 @@ Module mServer
     ''' Live stream: a frame at the asked rate (5 per second by default) and, where wanted, 100 ms of
     ''' tone every 100 ms, until media close or the connection ends.
     ''' </summary>
-    Private Sub streamlive(ByVal client As cClient, ByVal link As cLink, ByVal deviceid As Short, ByVal stream As Integer, ByVal framerate As Integer, ByVal audioonly As Boolean, ByVal withaudio As Boolean)
+    Private Sub streamlive(ByVal client As cClient, ByVal link As cLink, ByVal deviceid As Short, ByVal framerate As Integer, ByVal audioonly As Boolean, ByVal withaudio As Boolean)
         Dim interval As Integer = 1000 \ If(framerate > 0, framerate, 5)
         Dim nextframe As Date = Date.Now
         Dim relative As Long
         While link.streaming
             SyncLock link
-                If audioonly Or withaudio Then sendsample(client, link, maketone(link, 800), 1, stream, deviceid, Date.Now, relative)
+                If audioonly Or withaudio Then sendsample(client, link, maketone(link, 800), 1, 1, deviceid, Date.Now, relative)
                 If Not audioonly AndAlso Date.Now >= nextframe Then
-                    sendsample(client, link, makeframe(deviceid, "LIVE", Date.Now), 0, stream, deviceid, Date.Now, relative)
+                    sendsample(client, link, makeframe(deviceid, "LIVE", Date.Now), 0, 1, deviceid, Date.Now, relative)
                     nextframe = nextframe.AddMilliseconds(interval)
                 End If
             End SyncLock
