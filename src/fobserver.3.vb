@@ -783,6 +783,12 @@ Partial Public Class fObserver
             servers(servercontext).serverdataset.PRESETS.RemovePRESETSRow(tmpPresetRow(0))
         End If
 
+        ' The presets list of an open PTZ view follows the change.
+        If attachedptz AndAlso liveservercontext = servercontext AndAlso livedeviceid = deviceid Then
+            resetdevicecontext(DEVICECONTEXT.PTZ)
+            setuplivedevicecontext(DEVICECONTEXT.PTZ)
+        End If
+
     End Sub
 
 End Class

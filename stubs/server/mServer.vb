@@ -2,8 +2,8 @@
 ' 8502): logins and datasets from the files in serverdata/, generated MJPEG frames and G.711 tones
 ' for live and recorded media (encrypted with the session key handed out at login), statistics and
 ' events computed from serverdata/recordings.txt. Every command received is printed, and a line
-' typed at the console is sent to every connected program. It always presents itself as a demo
-' installation.
+' typed at the console is sent to every connected program ("@N line": to recording server N only).
+' It always presents itself as a demo installation.
 '   mono server.exe [admin|record|all] [data folder]
 Imports System.Drawing
 Imports System.Drawing.Imaging
@@ -64,8 +64,11 @@ Module mServer
             If line Is Nothing Then
                 Thread.Sleep(Timeout.Infinite)
             ElseIf line.Trim <> String.Empty Then
+                ' "@N line" goes only to the connections of recording server N.
+                Dim target As Integer = If(line.StartsWith("@"), CInt(line.Substring(1, line.IndexOf(" ") - 1)), 0)
+                If target > 0 Then line = line.Substring(line.IndexOf(" ") + 1)
                 For Each client As cClient In clientlist()
-                    client.Send(ASplit(0, line.Trim))
+                    If target = 0 OrElse (client.kind = 3 AndAlso client.serverid = target) Then client.Send(ASplit(0, line.Trim))
                 Next
             End If
         Loop
