@@ -3,17 +3,7 @@ Imports System.IO
 Public Class RulesTests
 
     Private Function sample(ByVal mediatype As Byte, ByVal subtype As Byte, ByVal data() As Byte, Optional ByVal key() As Byte = Nothing) As Byte()
-        Dim size As Integer = cSample.HEADERSIZE + data.Length
-        Dim plain(size - 1) As Byte
-        plain(0) = &HCC
-        plain(1) = &HCC
-        plain(2) = subtype
-        plain(3) = mediatype
-        Buffer.BlockCopy(BitConverter.GetBytes(Date.Now.ToFileTimeUtc), 0, plain, 6, 8)
-        Buffer.BlockCopy(BitConverter.GetBytes(size), 0, plain, 14, 4)
-        Buffer.BlockCopy(data, 0, plain, cSample.HEADERSIZE, data.Length)
-        If key Is Nothing Then Return plain
-        Return New cCrypt(key).EncryptSampleData(plain, size, size)
+        Return server.mRecordings.Sample(data, mediatype, subtype, 1, Date.Now, 0, key)
     End Function
 
     <Theory>

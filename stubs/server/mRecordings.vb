@@ -1,8 +1,8 @@
 ' Part of the server stand-in: the recording statistics and events computed from recordings.txt,
-' and the G.711 mu-law encoder of its tones.
+' the media samples it sends and the G.711 mu-law encoder of its tones.
 Imports mobserver
 
-Module mRecordings
+Public Module mRecordings
 
     Private Function fields(ByVal line As String) As String()
         Return line.Split(New Char() {" "c}, 6, StringSplitOptions.RemoveEmptyEntries)
@@ -62,6 +62,26 @@ Module mRecordings
         Next
         rows(0) = CStr(rows.Count - 1)
         Return AJoin(1, rows.ToArray)
+    End Function
+
+    ''' <summary>
+    ''' One sample: the 28-byte header, then the data; encrypted when a session key is given.
+    ''' </summary>
+    Public Function Sample(ByVal data() As Byte, ByVal mediatype As Byte, ByVal subtype As Byte, ByVal deviceid As Short, ByVal time As Date, ByVal relative As Long, ByVal key() As Byte) As Byte()
+        Dim size As Integer = cSample.HEADERSIZE + data.Length
+        Dim plain(size - 1) As Byte
+        plain(0) = &HCC
+        plain(1) = &HCC
+        plain(2) = subtype
+        plain(3) = mediatype
+        Buffer.BlockCopy(BitConverter.GetBytes(deviceid), 0, plain, 4, 2)
+        Buffer.BlockCopy(BitConverter.GetBytes(time.ToFileTimeUtc), 0, plain, 6, 8)
+        Buffer.BlockCopy(BitConverter.GetBytes(size), 0, plain, 14, 4)
+        Buffer.BlockCopy(BitConverter.GetBytes(relative), 0, plain, 18, 8)
+        Buffer.BlockCopy(data, 0, plain, cSample.HEADERSIZE, data.Length)
+        If key Is Nothing Then Return plain
+        Dim encryptsize As Integer
+        Return New cCrypt(key).EncryptSampleData(plain, size, encryptsize)
     End Function
 
     Public Function MuLaw(ByVal sample As Short) As Byte

@@ -241,26 +241,10 @@ Module mServer
         End While
     End Sub
 
-    ''' <summary>
-    ''' Sends one sample: the 28-byte header, then the data, encrypted with the session key.
-    ''' </summary>
     Private Sub sendsample(ByVal client As cClient, ByVal link As cLink, ByVal data() As Byte, ByVal mediatype As Byte, ByVal subtype As Byte, ByVal deviceid As Short, ByVal time As Date, Optional ByVal relative As Long = 0)
-        Dim size As Integer = cSample.HEADERSIZE + data.Length
-        Dim sample(size - 1) As Byte
-        sample(0) = &HCC
-        sample(1) = &HCC
-        sample(2) = subtype
-        sample(3) = mediatype
-        Buffer.BlockCopy(BitConverter.GetBytes(deviceid), 0, sample, 4, 2)
-        Buffer.BlockCopy(BitConverter.GetBytes(time.ToFileTimeUtc), 0, sample, 6, 8)
-        Buffer.BlockCopy(BitConverter.GetBytes(size), 0, sample, 14, 4)
-        Buffer.BlockCopy(BitConverter.GetBytes(relative), 0, sample, 18, 8)
-        Buffer.BlockCopy(data, 0, sample, cSample.HEADERSIZE, data.Length)
-        If client.sessionkey IsNot Nothing Then
-            sample = New cCrypt(client.sessionkey).EncryptSampleData(sample, size, size)
-        End If
+        Dim sample() As Byte = mRecordings.Sample(data, mediatype, subtype, deviceid, time, relative, client.sessionkey)
         Try
-            link.socket.Send(sample, size, SocketFlags.None)
+            link.socket.Send(sample)
         Catch ex As Exception
             link.streaming = False
         End Try
