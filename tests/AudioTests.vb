@@ -1,19 +1,4 @@
-Imports System.IO
-
 Public Class AudioTests
-
-    ''' <summary>The 16-bit samples the device stand-in played since the given file length.</summary>
-    Private Function played(ByVal since As Long) As Short()
-        Dim bytes() As Byte = File.ReadAllBytes(Environment.GetEnvironmentVariable("COREDLL_WAVEOUT_FILE"))
-        Dim samples((bytes.Length - since) \ 2 - 1) As Short
-        Buffer.BlockCopy(bytes, CInt(since), samples, 0, samples.Length * 2)
-        Return samples
-    End Function
-
-    Private Function length() As Long
-        Dim info As New FileInfo(Environment.GetEnvironmentVariable("COREDLL_WAVEOUT_FILE"))
-        Return If(info.Exists, info.Length, 0)
-    End Function
 
     <Theory>
     <InlineData(1003, "media open 1 101 3 ", " 2 -1 1")>
@@ -25,20 +10,20 @@ Public Class AudioTests
             host.SelectDevice(tag)
             host.Call("selectcontents", 1, 0)
             Assert.True(cHost.Pump(Function() server.Printed(open) AndAlso server.Printed(stream)), server.Output())
-            Dim start As Long = length()
-            Assert.True(cHost.Pump(Function() length() - start > 8000))
-            Assert.True(played(start).Max() > 5000)
+            Dim start As Long = cHost.PcmLength()
+            Assert.True(cHost.Pump(Function() cHost.PcmLength() - start > 8000))
+            Assert.True(cHost.Played(start).Max() > 5000)
             host.Call("IcFixedPicture1_Click", Nothing, EventArgs.Empty)
             Assert.True(host.Control("IcFixedPicture2").Visible)
             cHost.Wait(400)
-            start = length()
-            Assert.True(cHost.Pump(Function() length() - start > 4000))
-            Assert.Equal(0, played(start).Max())
+            start = cHost.PcmLength()
+            Assert.True(cHost.Pump(Function() cHost.PcmLength() - start > 4000))
+            Assert.Equal(0, cHost.Played(start).Max())
             host.Call("IcFixedPicture2_Click", Nothing, EventArgs.Empty)
             cHost.Wait(400)
-            start = length()
-            Assert.True(cHost.Pump(Function() length() - start > 4000))
-            Assert.True(played(start).Max() > 5000)
+            start = cHost.PcmLength()
+            Assert.True(cHost.Pump(Function() cHost.PcmLength() - start > 4000))
+            Assert.True(cHost.Played(start).Max() > 5000)
             host.Call("selectcontents", 0, 0)
             Assert.Equal(0, host.Member("audiomodeex"))
         End Using

@@ -125,7 +125,7 @@ Public Class LiveTests
             host.WaitForDevices(5)
             Dim viewer As ucLiveViewer2 = openlive(host, 1001)
             viewer.RefuseVideo = True
-            mMain.localsnapshotfolder = Path.Combine(Path.GetTempPath, "snapshots" & Guid.NewGuid.ToString("N")) & "\"
+            mMain.localsnapshotfolder = Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "snapshots" & Guid.NewGuid.ToString("N")) & "\"
             Dim time As Long = frametime(viewer)
             Dim name As String = Date.FromFileTimeUtc(time).ToLocalTime.ToString("yyMMdd_HHmmss")
             CType(host.Control("Button7"), Button).PerformClick()

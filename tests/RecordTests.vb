@@ -70,6 +70,10 @@ Public Class RecordTests
             cHost.CallOn(controller, "UcImageButton3_Click", Nothing, EventArgs.Empty)
             Assert.True(cHost.Pump(Function() clock(host) >= New TimeSpan(8, 10, 2)))
             Assert.True(cHost.Pump(Function() server.Printed("media loadsamplem 1 ") AndAlso server.Printed(" 65536 0 0 0")))
+            ' Recorded audio plays at 1:1 forward.
+            Dim start As Long = cHost.PcmLength()
+            Assert.True(cHost.Pump(Function() cHost.PcmLength() - start > 4000))
+            Assert.True(cHost.Played(start).Max() > 5000)
             cHost.CallOn(controller, "UcImageButton2_Click", Nothing, EventArgs.Empty)
             Dim paused As TimeSpan = clock(host)
             cHost.Wait(1200)

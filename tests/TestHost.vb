@@ -101,6 +101,19 @@ Public Class cHost
         Pump(Function() False, milliseconds)
     End Sub
 
+    ''' <summary>The 16-bit samples the device stand-in played since the given file length.</summary>
+    Public Shared Function Played(ByVal since As Long) As Short()
+        Dim bytes() As Byte = File.ReadAllBytes(Environment.GetEnvironmentVariable("COREDLL_WAVEOUT_FILE"))
+        Dim samples((bytes.Length - since) \ 2 - 1) As Short
+        Buffer.BlockCopy(bytes, CInt(since), samples, 0, samples.Length * 2)
+        Return samples
+    End Function
+
+    Public Shared Function PcmLength() As Long
+        Dim info As New FileInfo(Environment.GetEnvironmentVariable("COREDLL_WAVEOUT_FILE"))
+        Return If(info.Exists, info.Length, 0)
+    End Function
+
     Public Function Member(ByVal name As String) As Object
         Return [Get](Form, name)
     End Function

@@ -56,7 +56,10 @@ Module mServer
     Sub Main(ByVal args() As String)
         Dim mode As String = If(args.Length > 0, args(0), "all")
         datafolder = If(args.Length > 1, args(1), Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "serverdata"))
-        If mode <> "record" Then listen(mMain.ADMINISTRATORPORT)
+        If mode <> "record" Then
+            File.Delete(sessionsfile)
+            listen(mMain.ADMINISTRATORPORT)
+        End If
         If mode <> "admin" Then listen(mMain.SERVERPORT)
         Console.WriteLine("server stand-in ({0}) ready; a line typed here is sent to every connected program", mode)
         Do
