@@ -87,6 +87,10 @@ Public Class cMobileCommander
             Return
         End Try
 
+        If closing Then
+            socket.Close()
+            Return
+        End If
         state.commandsocket = socket
         state.commandsender = New cMobileSocketSender(socket, SocketType.Stream)
         remoteaddress = CType(socket.RemoteEndPoint, IPEndPoint).Address.ToString
