@@ -4,9 +4,7 @@ Public Class AudioTests
     <InlineData(1003, "media open 1 101 3 ", " 2 -1 1")>
     <InlineData(1004, "media open 1 101 4 ", " 1 -1 2")>
     Public Sub LiveAudioPlaysTheToneAndMuteSilencesIt(ByVal tag As Integer, ByVal open As String, ByVal stream As String)
-        Using server As New cServerProcess, host As New cHost
-            host.SignIn("admin", "admin")
-            host.WaitForDevices(5)
+        Using server As New cServerProcess, host As cHost = cHost.SignedIn("admin", 5)
             host.SelectDevice(tag)
             host.Call("selectcontents", 1, 0)
             Assert.True(cHost.Pump(Function() server.Printed(open) AndAlso server.Printed(stream)), server.Output())

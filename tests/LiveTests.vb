@@ -18,9 +18,7 @@ Public Class LiveTests
 
     <Fact>
     Public Sub LiveShowsTheFramesOfTheChosenCamera()
-        Using server As New cServerProcess, host As New cHost
-            host.SignIn("admin", "admin")
-            host.WaitForDevices(5)
+        Using server As New cServerProcess, host As cHost = cHost.SignedIn("admin", 5)
             Dim viewer As ucLiveViewer2 = openlive(host, 1001)
             Assert.True(server.Printed("media open 1 101 1 "))
             Dim first As Long = frametime(viewer)
@@ -59,9 +57,7 @@ Public Class LiveTests
 
     <Fact>
     Public Sub DigitalZoomButtonsKeysArrowsAndDragging()
-        Using server As New cServerProcess, host As New cHost
-            host.SignIn("admin", "admin")
-            host.WaitForDevices(5)
+        Using server As New cServerProcess, host As cHost = cHost.SignedIn("admin", 5)
             Dim viewer As ucLiveViewer2 = openlive(host, 1001)
             Dim source As Func(Of Rectangle) = Function() New Rectangle(CInt(cHost.[Get](viewer, "sourcex")), CInt(cHost.[Get](viewer, "sourcey")), CInt(cHost.[Get](viewer, "sourcewidth")), CInt(cHost.[Get](viewer, "sourceheight")))
             Assert.Equal(New Rectangle(0, 0, 320, 240), source())
@@ -84,9 +80,7 @@ Public Class LiveTests
 
     <Fact>
     Public Sub PtzCommandsUseTheSpeedTableAndThePriority()
-        Using server As New cServerProcess, host As New cHost
-            host.SignIn("admin", "admin")
-            host.WaitForDevices(5)
+        Using server As New cServerProcess, host As cHost = cHost.SignedIn("admin", 5)
             Dim viewer As ucLiveViewer2 = openlive(host, 1002)
             Dim presets As ComboBox = CType(host.Control("ComboBox1"), ComboBox)
             Assert.Equal({"1 - Gate", "2 - Road"}, presets.Items.Cast(Of String).ToArray)
@@ -108,9 +102,7 @@ Public Class LiveTests
 
     <Fact>
     Public Sub OutputButtonPulsesItsOutput()
-        Using server As New cServerProcess, host As New cHost
-            host.SignIn("admin", "admin")
-            host.WaitForDevices(5)
+        Using server As New cServerProcess, host As cHost = cHost.SignedIn("admin", 5)
             openlive(host, 1001)
             CType(host.Member("NumericUpDown2"), NumericUpDown).Value = 7
             CType(host.Control("Button11"), Button).PerformClick()
@@ -120,9 +112,7 @@ Public Class LiveTests
 
     <Fact>
     Public Sub SnapshotSavesTheFrameNamedByItsTime()
-        Using server As New cServerProcess, host As New cHost
-            host.SignIn("admin", "admin")
-            host.WaitForDevices(5)
+        Using server As New cServerProcess, host As cHost = cHost.SignedIn("admin", 5)
             Dim viewer As ucLiveViewer2 = openlive(host, 1001)
             viewer.RefuseVideo = True
             mMain.localsnapshotfolder = Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "snapshots" & Guid.NewGuid.ToString("N")) & "\"
@@ -139,9 +129,7 @@ Public Class LiveTests
 
     <Fact>
     Public Sub SettingsApplyToTheNextLiveView()
-        Using server As New cServerProcess, host As New cHost
-            host.SignIn("admin", "admin")
-            host.WaitForDevices(5)
+        Using server As New cServerProcess, host As cHost = cHost.SignedIn("admin", 5)
             host.Call("menuitemsetup_Click", Nothing, EventArgs.Empty)
             Assert.True(host.Control("panelsetup").Visible)
             CType(host.Member("RadioButton2"), RadioButton).Checked = True
@@ -159,9 +147,7 @@ Public Class LiveTests
 
     <Fact>
     Public Sub FullScreenByMenuLeftByEnterOrDoubleClick()
-        Using server As New cServerProcess, host As New cHost
-            host.SignIn("admin", "admin")
-            host.WaitForDevices(5)
+        Using server As New cServerProcess, host As cHost = cHost.SignedIn("admin", 5)
             Dim viewer As ucLiveViewer2 = openlive(host, 1001)
             host.Call("menuitemfull_Click", Nothing, EventArgs.Empty)
             Assert.Null(host.Form.Menu)

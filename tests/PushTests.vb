@@ -3,9 +3,7 @@ Public Class PushTests
     Private Const NA As String = "-2147483648"
 
     Private Function live(ByVal server As cServerProcess, ByVal user As String, ByVal devices As Integer, ByVal tag As Integer) As cHost
-        Dim host As New cHost
-        host.SignIn(user, user)
-        Assert.True(host.WaitForDevices(devices))
+        Dim host As cHost = cHost.SignedIn(user, devices)
         host.SelectDevice(tag)
         host.Call("selectcontents", 1, 0)
         Dim viewer As ucLiveViewer2 = CType(host.Member("UcLiveViewer21"), ucLiveViewer2)

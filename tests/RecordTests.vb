@@ -13,9 +13,7 @@ Public Class RecordTests
     End Sub
 
     Private Function overview(ByVal server As cServerProcess) As cHost
-        Dim host As New cHost
-        host.SignIn("admin", "admin")
-        host.WaitForDevices(5)
+        Dim host As cHost = cHost.SignedIn("admin", 5)
         host.SelectDevice(1001)
         host.Call("menuitemrecord_Click", Nothing, EventArgs.Empty)
         Assert.True(cHost.Pump(Function() cells(host).Count = 4))

@@ -35,9 +35,7 @@ Public Class SignInTests
 
     <Fact>
     Public Sub TreeShowsPermittedServersByProfileAndTheirCameras()
-        Using server As New cServerProcess, host As New cHost
-            Assert.True(host.SignIn("admin", "admin"))
-            Assert.True(host.WaitForDevices(5))
+        Using server As New cServerProcess, host As cHost = cHost.SignedIn("admin", 5)
             Dim tree As TreeView = host.Tree()
             Assert.Equal({"1 - Building A", "2 - Building B", "3 - Archive"}, tree.Nodes.Cast(Of TreeNode).Select(Function(n) n.Text).ToArray)
             Assert.Equal({"1 - Entrance", "2 - Parking PTZ", "3 - Hall", "4 - Office"}, tree.Nodes(0).Nodes.Cast(Of TreeNode).Select(Function(n) n.Text).ToArray)
@@ -52,9 +50,7 @@ Public Class SignInTests
 
     <Fact>
     Public Sub RestrictionsLimitTheCamerasOfAUser()
-        Using server As New cServerProcess, host As New cHost
-            Assert.True(host.SignIn("guard", "guard"))
-            Assert.True(host.WaitForDevices(2))
+        Using server As New cServerProcess, host As cHost = cHost.SignedIn("guard", 2)
             Assert.Equal(1, host.Tree().Nodes.Count)
             Assert.Equal({"1 - Entrance", "4 - Office"}, host.Tree().Nodes(0).Nodes.Cast(Of TreeNode).Select(Function(n) n.Text).ToArray)
             Assert.False(mMain.GetCameraPermission(False, 0, 4, mMain.CameraPermissions.OUTPUTS))
@@ -111,8 +107,7 @@ Public Class SignInTests
 
     <Fact>
     Public Sub DemoInstallationRemindsEveryTwelveMinutes()
-        Using server As New cServerProcess, host As New cHost
-            Assert.True(host.SignIn("admin", "admin"))
+        Using server As New cServerProcess, host As cHost = cHost.SignedIn("admin", 5)
             Dim timer As Timer = CType(host.Member("demotimer"), Timer)
             Assert.True(timer.Enabled)
             Assert.Equal(720000, timer.Interval)
@@ -123,8 +118,7 @@ Public Class SignInTests
 
     <Fact>
     Public Sub CloseAsksThenLogsOut()
-        Using server As New cServerProcess, host As New cHost
-            Assert.True(host.SignIn("admin", "admin"))
+        Using server As New cServerProcess, host As cHost = cHost.SignedIn("admin", 5)
             cHost.Answer = DialogResult.No
             host.Call("menuitemclose_Click", Nothing, EventArgs.Empty)
             Assert.True(host.Form.Visible)

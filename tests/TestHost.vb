@@ -1,6 +1,7 @@
 Imports System.IO
 Imports System.Reflection
 Imports System.Threading
+Imports Xunit
 
 ''' <summary>
 ''' The server stand-in run as a process: its printed lines are collected and a line can be typed
@@ -158,6 +159,14 @@ Public Class cHost
         Control("TextBox3").Text = server
         CType(Control("Button1"), Button).PerformClick()
         Return Pump(Function() Control("panellist").Visible Or Control("Button1").Enabled)
+    End Function
+
+    ''' <summary>A new window signed in as user (password = name), its tree showing count devices.</summary>
+    Public Shared Function SignedIn(ByVal user As String, ByVal count As Integer) As cHost
+        Dim host As New cHost
+        Assert.True(host.SignIn(user, user))
+        Assert.True(host.WaitForDevices(count))
+        Return host
     End Function
 
     Public Function Tree() As TreeView
