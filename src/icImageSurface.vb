@@ -66,6 +66,15 @@ Protected Overrides Sub OnPaint(ByVal e As PaintEventArgs)
    End If
 End Sub
 
+Protected Overrides Function IsInputKey(ByVal keyData As Keys) As Boolean
+   ' The arrow keys reach KeyDown, as on the device, instead of moving the focus.
+   Select Case keyData
+      Case Keys.Left, Keys.Up, Keys.Right, Keys.Down
+         Return True
+   End Select
+   Return MyBase.IsInputKey(keyData)
+End Function
+
 Private Sub icImageSurface_Resize (ByVal sender As Object, ByVal e As EventArgs) Handles MyBase.Resize
    coreviewer.SetVideoDestination(New Rectangle(0, 0, Width, Height))
 End Sub

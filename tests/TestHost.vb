@@ -102,6 +102,13 @@ Public Class cHost
         Pump(Function() False, milliseconds)
     End Sub
 
+    ''' <summary>A key as the message loop hands it on: PreProcessMessage first (the dialog keys),
+    ''' then, unless that took it, the control's WndProc, which raises KeyDown or KeyUp.</summary>
+    Public Shared Sub Press(ByVal target As Control, ByVal key As Keys, Optional ByVal release As Boolean = False)
+        Dim msg As Message = Message.Create(target.Handle, If(release, &H101, &H100), New IntPtr(key), IntPtr.Zero)
+        If Not target.PreProcessMessage(msg) Then CallOn(target, "WndProc", msg)
+    End Sub
+
     ''' <summary>The 16-bit samples the device stand-in played since the given file length.</summary>
     Public Shared Function Played(ByVal since As Long) As Short()
         Dim bytes() As Byte = File.ReadAllBytes(Environment.GetEnvironmentVariable("COREDLL_WAVEOUT_FILE"))
