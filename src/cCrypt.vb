@@ -45,28 +45,29 @@ Public Class cCrypt
 
         'create rijndael and encryptor/decryptor state
         openrijndael()
+        Try
+            'calculate result size = header gap + (sample gap + space for suffix) padded to a 16 byte boundary
+            encryptsize = cSample.HEADERSIZE + alignvalue(samplesize - cSample.HEADERSIZE + cSample.CRYPTSIZE, 16)
 
-        'calculate result size = header gap + (sample gap + space for suffix) padded to a 16 byte boundary
-        encryptsize = cSample.HEADERSIZE + alignvalue(samplesize - cSample.HEADERSIZE + cSample.CRYPTSIZE, 16)
+            'allocate memory and copy sample header
+            ReDim encbuff(encryptsize - 1)
+            System.Buffer.BlockCopy(sampledata, 0, encbuff, 0, cSample.HEADERSIZE)
 
-        'allocate memory and copy sample header
-        ReDim encbuff(encryptsize - 1)
-        System.Buffer.BlockCopy(sampledata, 0, encbuff, 0, cSample.HEADERSIZE)
+            ' slightly hacky to encode the fact it's encrypted
+            encbuff(1) = &HCD
 
-        ' slightly hacky to encode the fact it's encrypted
-        encbuff(1) = &HCD
-
-        'create encrypted data
-        memstream = New MemoryStream(encbuff, cSample.HEADERSIZE, encryptsize - cSample.HEADERSIZE)
-        instream = New CryptoStream(memstream, encryptor, CryptoStreamMode.Write)
-        instream.Write(sampledata, cSample.HEADERSIZE, samplesize - cSample.HEADERSIZE)  'write the sample data itself
-        instream.Write(coresuffix, 0, cSample.CRYPTSIZE)    'write the suffix
-        instream.FlushFinalBlock()
-        instream.Close()
-        memstream.Close()
-
-        'release rijndael object
-        closerijndael()
+            'create encrypted data
+            memstream = New MemoryStream(encbuff, cSample.HEADERSIZE, encryptsize - cSample.HEADERSIZE)
+            instream = New CryptoStream(memstream, encryptor, CryptoStreamMode.Write)
+            instream.Write(sampledata, cSample.HEADERSIZE, samplesize - cSample.HEADERSIZE)  'write the sample data itself
+            instream.Write(coresuffix, 0, cSample.CRYPTSIZE)    'write the suffix
+            instream.FlushFinalBlock()
+            instream.Close()
+            memstream.Close()
+        Finally
+            'release rijndael object, also when the data does not fit
+            closerijndael()
+        End Try
 
         Return encbuff
     End Function
@@ -78,20 +79,21 @@ Public Class cCrypt
 
         'create rijndael and encryptor/decryptor state
         openrijndael()
+        Try
+            'allocate memory
+            ReDim encbuff(size - 1)
 
-        'allocate memory
-        ReDim encbuff(size - 1)
-
-        'create encrypted data
-        memstream = New MemoryStream(encbuff, 0, size)
-        instream = New CryptoStream(memstream, encryptor, CryptoStreamMode.Write)
-        instream.Write(data, 0, size)  'write the data itself
-        instream.FlushFinalBlock()
-        instream.Close()
-        memstream.Close()
-
-        'release rijndael object
-        closerijndael()
+            'create encrypted data
+            memstream = New MemoryStream(encbuff, 0, size)
+            instream = New CryptoStream(memstream, encryptor, CryptoStreamMode.Write)
+            instream.Write(data, 0, size)  'write the data itself
+            instream.FlushFinalBlock()
+            instream.Close()
+            memstream.Close()
+        Finally
+            'release rijndael object, also when the data does not fit
+            closerijndael()
+        End Try
 
         Return encbuff
     End Function
@@ -113,23 +115,24 @@ Public Class cCrypt
 
         'create rijndael and encryptor/decryptor state
         openrijndael()
+        Try
+            'allocate memory
+            ReDim imagebuffer(decryptsize - 1)
+            ReDim checkbuffer(cSample.CRYPTSIZE - 1)
 
-        'allocate memory
-        ReDim imagebuffer(decryptsize - 1)
-        ReDim checkbuffer(cSample.CRYPTSIZE - 1)
-
-        'decrypt data
-        System.Buffer.BlockCopy(sampledata, 0, imagebuffer, 0, cSample.HEADERSIZE)
-        imagebuffer(1) = &HCC
-        memstream = New MemoryStream(sampledata, cSample.HEADERSIZE, samplesize - cSample.HEADERSIZE)
-        instream = New CryptoStream(memstream, decryptor, CryptoStreamMode.Read)
-        instream.Read(imagebuffer, cSample.HEADERSIZE, decryptsize - cSample.HEADERSIZE)  'read the sample data itself
-        instream.Read(checkbuffer, 0, cSample.CRYPTSIZE)    'read the suffix
-        instream.Close()
-        memstream.Close()
-
-        'release rijndael object
-        closerijndael()
+            'decrypt data
+            System.Buffer.BlockCopy(sampledata, 0, imagebuffer, 0, cSample.HEADERSIZE)
+            imagebuffer(1) = &HCC
+            memstream = New MemoryStream(sampledata, cSample.HEADERSIZE, samplesize - cSample.HEADERSIZE)
+            instream = New CryptoStream(memstream, decryptor, CryptoStreamMode.Read)
+            instream.Read(imagebuffer, cSample.HEADERSIZE, decryptsize - cSample.HEADERSIZE)  'read the sample data itself
+            instream.Read(checkbuffer, 0, cSample.CRYPTSIZE)    'read the suffix
+            instream.Close()
+            memstream.Close()
+        Finally
+            'release rijndael object, also when the data does not fit
+            closerijndael()
+        End Try
 
         ' make sure suffix is correct.  If not, then decryption failed.
         For i = 0 To cSample.CRYPTSIZE - 1
@@ -148,19 +151,20 @@ Public Class cCrypt
 
         'create rijndael and encryptor/decryptor state
         openrijndael()
+        Try
+            'allocate memory
+            ReDim imagebuffer(size - 1)
 
-        'allocate memory
-        ReDim imagebuffer(size - 1)
-
-        'decrypt data
-        memstream = New MemoryStream(data, 0, size)
-        instream = New CryptoStream(memstream, decryptor, CryptoStreamMode.Read)
-        instream.Read(imagebuffer, 0, size)  'read the data itself
-        instream.Close()
-        memstream.Close()
-
-        'release rijndael object
-        closerijndael()
+            'decrypt data
+            memstream = New MemoryStream(data, 0, size)
+            instream = New CryptoStream(memstream, decryptor, CryptoStreamMode.Read)
+            instream.Read(imagebuffer, 0, size)  'read the data itself
+            instream.Close()
+            memstream.Close()
+        Finally
+            'release rijndael object, also when the data does not fit
+            closerijndael()
+        End Try
 
         'return decrypted data
         Return imagebuffer

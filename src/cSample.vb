@@ -42,6 +42,7 @@ Public Class cSample
         dest.absolutetimestamp = sample.absolutetimestamp
         dest.size = sample.size
         dest.relativetimestamp = sample.relativetimestamp
+        dest.flags = sample.flags
 
         dest.specialdatasize = sample.specialdatasize
         dest.specialvideokeyframe = sample.specialvideokeyframe

@@ -4,7 +4,8 @@ Public Class cThreadingTimer
 
     Private coretimer As Threading.Timer
     Private timeresolution As Integer
-    Private timerhandle As New AutoResetEvent(True)
+    ' A Monitor lock, so that a Fire handler may call Stop or Run on its own thread.
+    Private timerhandle As New Object
     Private timerrunning As Boolean
 
     Public Sub New()
@@ -12,20 +13,20 @@ Public Class cThreadingTimer
     End Sub
 
     Public Sub Run(ByVal resolution As Integer)
-        timerhandle.WaitOne()
+        Monitor.Enter(timerhandle)
 
         timeresolution = resolution
         coretimer.Change(timeresolution, Timeout.Infinite)
         timerrunning = True
 
-        timerhandle.Set()
+        Monitor.Exit(timerhandle)
     End Sub
 
     Public Sub [Stop]()
-        timerhandle.WaitOne()
+        Monitor.Enter(timerhandle)
         coretimer.Change(Timeout.Infinite, Timeout.Infinite)
         timerrunning = False
-        timerhandle.Set()
+        Monitor.Exit(timerhandle)
     End Sub
 
     Public Sub [Close]()
@@ -34,16 +35,16 @@ Public Class cThreadingTimer
     End Sub
 
     Private Sub coretimercallback(ByVal state As Object)
-        timerhandle.WaitOne()
+        Monitor.Enter(timerhandle)
         If timerrunning = False Then
-            timerhandle.Set()
+            Monitor.Exit(timerhandle)
             Exit Sub
         End If
 
         RaiseEvent Fire()
         coretimer.Change(timeresolution, Timeout.Infinite)
 
-        timerhandle.Set()
+        Monitor.Exit(timerhandle)
     End Sub
 
 End Class

@@ -231,14 +231,12 @@ Public Class cWavePlayer
         If waveout <> IntPtr.Zero Then
             Dim result As IntPtr
 
+            ' Reset returns every queued buffer; their MM_WOM_DONE messages unprepare, free and
+            ' uncount them in order, ahead of any sample written after this.
             result = mWaveImport.waveOutReset(waveout)
             result = mWaveImport.waveOutPause(waveout)
 
             wavepaused = True
-
-            wavequeue.Clear()
-
-            wavebuffersize = 0
         End If
 
         wavehandle.Set()

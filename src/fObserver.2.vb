@@ -225,6 +225,8 @@ Partial Public Class fObserver
                 Case -2
                     Me.Label7.Text = mMain.GetText("loginservernotresponding")
             End Select
+            ' The failed commander is closed, so the next sign-in opens a fresh one.
+            closemaincommander()
             Me.TextBox3.Focus()
             Me.Button1.Enabled = True
         Else

@@ -165,6 +165,8 @@ Partial Public Class fObserver
     Private Sub handledatasetgetmadministrator(ByVal madministratorxml As String, ByVal sessionid As Long)
         Dim permittedserverids As New List(Of Short)
         Dim xmlstream As New StringReader(madministratorxml)
+        ' Cleared first so ReadXml does not merge the new rows into stale ones.
+        madministratordataset.Clear()
         madministratordataset.ReadXml(xmlstream)
         xmlstream.Close()
 
@@ -211,7 +213,8 @@ Partial Public Class fObserver
             ' match, the first row's profile decides how to connect.
             mserverids = CType(madministratordataset.USERPROFILES.Select("serverid=" + cMConvert.ToString(k) + " AND userid=" + cMConvert.ToString(globaluserid)), cMAdministratorDataSet.USERPROFILESRow())
             If UBound(mserverids) > -1 Then
-                'server permitted
+                'server permitted; a dataset received again first closes the old connection
+                If Not servers(k - 1) Is Nothing Then Call closeservercommander(CShort(k - 1))
                 servers(k - 1) = New cServer
                 servers(k - 1).id = k
                 servers(k - 1).name = madministratordataset.SERVERS(h).name
@@ -650,6 +653,7 @@ Partial Public Class fObserver
         devicesrow.ptz = CShort(ptz)
         devicesrow.audiomode = 0
         devicesrow.audiodeviceid = 0
+        devicesrow.recordoffset = 0
         ' Only stream 1 is created, matching the streamid=1 filter used for stream updates.
         streamrow.deviceid = deviceid
         'streamid allways 1

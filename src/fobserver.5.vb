@@ -267,9 +267,10 @@ Partial Public Class fObserver
                 audioreceiver.OpenMedia(servercontext, -1, deviceid)
                 audiomodeex = 1
             Else
-                ' With media type 1 on stream 1, audio comes only from audioreceiver and only when
-                ' playerrecord is set. Otherwise it is taken from the live video stream.
-                If streamrows(0).mediatypeid = 1 Then
+                ' With media type 1 on stream 1 (or no stream 1 row), audio comes only from
+                ' audioreceiver and only when playerrecord is set. Otherwise it is taken from the
+                ' live video stream.
+                If UBound(streamrows) = -1 OrElse streamrows(0).mediatypeid = 1 Then
                     If playerrecord Then
                         audioreceiver.OpenMedia(servercontext, -1, deviceid)
                         audiomodeex = 1

@@ -32,7 +32,7 @@ Partial Public Class icFixedPicture
                 Left = anchormarginproperty.Width
             End If
 
-            If (Anchor And AnchorStyles.Right) = AnchorStyles.Right Then
+            If (Anchor And AnchorStyles.Right) = AnchorStyles.Right And Not Parent Is Nothing Then
                 Left = Parent.Width - Width - anchormarginproperty.Width
             End If
 
@@ -44,7 +44,7 @@ Partial Public Class icFixedPicture
                 Top = anchormarginproperty.Height
             End If
 
-            If (Anchor And AnchorStyles.Bottom) = AnchorStyles.Bottom Then
+            If (Anchor And AnchorStyles.Bottom) = AnchorStyles.Bottom And Not Parent Is Nothing Then
                 Top = Parent.Height - Height - anchormarginproperty.Height
             End If
         End If

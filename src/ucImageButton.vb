@@ -41,7 +41,7 @@ Public Class ucImageButton
         If images1property.Images.Count = 0 Then Exit Sub
 
         If Not images2property Is Nothing Then
-            If images1property.Images.Count > 0 Then
+            If images2property.Images.Count > 0 Then
                 If Width >= images2property.ImageSize.Width Then
                     imagelistindex = 1
                 Else

@@ -172,13 +172,13 @@ Public Class ucLiveViewer2
             Dim rowserver() As cMServerDataSet.STREAMSRow
             If Not hascluster Then
                 ' The media type always comes from the device's stream 1 row, whichever stream was
-                ' requested.
+                ' requested; without that row it is 1.
                 rowserver = servers(baseservercontext).serverdataset.STREAMS.Select("deviceid=" & cMConvert.ToString(deviceid) & " AND streamid=1")
             Else
                 rowserver = clusterinfo(CShort(baseservercontext + 1)).dataset.STREAMS.Select("deviceid=" & cMConvert.ToString(deviceid) & " AND streamid=1")
             End If
 
-            mediatypeid = rowserver(0).mediatypeid
+            If UBound(rowserver) = -1 Then mediatypeid = 1 Else mediatypeid = rowserver(0).mediatypeid
 
             openmediacore()
         End If
@@ -271,7 +271,7 @@ Public Class ucLiveViewer2
     Protected Overrides Function mouseleftuphandler(ByVal source As Integer) As Boolean
         If MyBase.mouseleftuphandler(source) Then Return True
         ' Releasing the button sends a 0,0 stop and resets the stored values.
-        If ptzactive And ptzmouseflag Then
+        If ptzmouseflag Then
             ptzmouseflag = False
 
             ptzpanvalue = 0

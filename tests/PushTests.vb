@@ -20,6 +20,8 @@ Public Class PushTests
         Using server As New cServerProcess, host As cHost = live(server, "admin", 5, 1001)
             server.Push("@1 device add 7 Garden 1 10.0.0.17 80 user pass 0 1 10 5 token")
             Assert.True(cHost.Pump(Function() devices(host).Contains("7 - Garden")))
+            host.SelectDevice(1007)
+            Assert.Equal(CShort(7), host.Member("preparedeviceid"))
             Assert.Equal(1, host.Tree().Nodes(1).Nodes.Count)
             server.Push("@1 device update configuration 0 7 Lawn " & String.Join(" ", Enumerable.Repeat(NA, 4)) & " ##NA " & String.Join(" ", Enumerable.Repeat(NA, 6)))
             Assert.True(cHost.Pump(Function() devices(host).Contains("7 - Lawn")))

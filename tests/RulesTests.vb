@@ -59,6 +59,15 @@ Public Class RulesTests
     End Sub
 
     <Fact>
+    Public Sub AFrameThatDoesNotDecryptLeavesTheCipherUsable()
+        Dim crypt As New cCrypt(cCrypt.GenerateKey())
+        Assert.ThrowsAny(Of Exception)(Function() cMobileCommander.DecodeFrame(crypt, New Byte(19) {}))
+        Dim decoded() As String = Nothing
+        Assert.True(Threading.Tasks.Task.Run(Sub() decoded = cMobileCommander.DecodeFrame(crypt, cMobileCommander.EncodeFrame(crypt, {"user", "logout"}).Skip(4).ToArray)).Wait(5000))
+        Assert.Equal({"user", "logout"}, decoded)
+    End Sub
+
+    <Fact>
     Public Sub G711DecodersAndThePlayerRules()
         Assert.Equal(New Byte() {0, 0, &H7C, &H7D, &H84, &H82}, New cG711MuLawDecoder().Decode({&HFF, &H80, &H0}, 0))
         Assert.Equal(New Byte() {8, 0, &HF8, &HFF}, New cG711ALawDecoder().Decode({&H0, &HD5, &H55}, 1, 2))
@@ -73,11 +82,17 @@ Public Class RulesTests
         Assert.Equal(0, queued())
         player.RenderAudioSample(sample(1, 13, New Byte(799) {}, key), 844)
         Assert.Equal(1600, queued())
+        ' A reset hands its buffers back through their done messages; a sample written before
+        ' those arrive stays queued.
+        player.Reset()
+        player.RenderAudioSample(sample(1, 1, New Byte(199) {}), 228)
+        cHost.Wait(100)
+        Assert.Equal(400, queued())
         ' At most 16384 bytes wait for the device; a sample past that is dropped.
         For i As Integer = 1 To 10
             player.RenderAudioSample(sample(1, 1, New Byte(799) {}), 828)
         Next
-        Assert.Equal(16000, queued())
+        Assert.Equal(14800, queued())
         player.Close()
     End Sub
 

@@ -45,6 +45,11 @@ Public Class SignInTests
             host.SelectDevice(2001)
             Assert.Equal(CShort(1), host.Member("prepareservercontext"))
             Assert.Equal(CShort(1), host.Member("preparedeviceid"))
+            ' The administration dataset sent again (a settings change) replaces the old rows.
+            host.Call("handledatasetgetmadministrator", IO.File.ReadAllText(IO.Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "serverdata", "madministrator.xml")), mMain.globalsessionid)
+            Assert.Equal(3, mMain.madministratordataset.SERVERS.Rows.Count)
+            Assert.True(cHost.Pump(Function() mMain.servers(0).online AndAlso mMain.servers(1).online AndAlso host.WaitForDevices(5)))
+            Assert.Equal(3, tree.Nodes.Count)
         End Using
     End Sub
 
