@@ -255,7 +255,7 @@ Public Class ucLiveViewer2
 
     Protected Overrides Function mousemovehandler(ByVal source As Integer, ByVal x As Integer, ByVal y As Integer) As Boolean
         If MyBase.mousemovehandler(source, x, y) Then Return True
-        If ptzmouseflag Then
+        If ptzactive And ptzmouseflag Then
             Dim newpanvalue As Integer = getintervalvaluex(x)
             Dim newtiltvalue As Integer = getintervalvaluey(y)
             ' Pan/tilt events are raised only when a value changes, not on every move.
@@ -270,7 +270,8 @@ Public Class ucLiveViewer2
 
     Protected Overrides Function mouseleftuphandler(ByVal source As Integer) As Boolean
         If MyBase.mouseleftuphandler(source) Then Return True
-        ' Releasing the button sends a 0,0 stop and resets the stored values.
+        ' Releasing the button sends a 0,0 stop and resets the stored values, also for a drag that
+        ' PTZ being turned off interrupted.
         If ptzmouseflag Then
             ptzmouseflag = False
 
