@@ -32,9 +32,7 @@ Public Class AudioTests
         Using server As New cServerProcess, host As cHost = cHost.SignedIn("admin", 5)
             Dim streams As cMServerDataSet.STREAMSDataTable = mMain.servers(0).serverdataset.STREAMS
             streams.RemoveSTREAMSRow(CType(streams.Select("deviceid=1")(0), cMServerDataSet.STREAMSRow))
-            host.SelectDevice(1001)
-            host.Call("selectcontents", 1, 0)
-            Assert.True(cHost.Pump(Function() CType(host.Member("UcLiveViewer21"), ucLiveViewer2).MediaStatus = 2))
+            host.OpenLive(1001)
             Assert.Equal(0, host.Member("audiomodeex"))
         End Using
     End Sub

@@ -2,14 +2,6 @@ Imports System.IO
 
 Public Class LiveTests
 
-    Private Function openlive(ByVal host As cHost, ByVal tag As Integer) As ucLiveViewer2
-        host.SelectDevice(tag)
-        host.Call("selectcontents", 1, 0)
-        Dim viewer As ucLiveViewer2 = CType(host.Member("UcLiveViewer21"), ucLiveViewer2)
-        Assert.True(cHost.Pump(Function() viewer.MediaStatus = 2 AndAlso CBool(cHost.[Get](viewer, "nativesizeflag") = 1)))
-        Return viewer
-    End Function
-
     Private Function frametime(ByVal viewer As ucLiveViewer2) As Long
         Dim time As Long
         viewer.Snapshot(time, 0)
@@ -19,7 +11,7 @@ Public Class LiveTests
     <Fact>
     Public Sub LiveShowsTheFramesOfTheChosenCamera()
         Using server As New cServerProcess, host As cHost = cHost.SignedIn("admin", 5)
-            Dim viewer As ucLiveViewer2 = openlive(host, 1001)
+            Dim viewer As ucLiveViewer2 = host.OpenLive(1001)
             Assert.True(server.Printed("media open 1 101 1 "))
             Dim first As Long = frametime(viewer)
             Assert.True(cHost.Pump(Function() frametime(viewer) > first))
@@ -29,7 +21,7 @@ Public Class LiveTests
             Assert.Equal(New Size(240, 180), surface.Size)
             host.Call("selectcontents", 0, 0)
             Assert.True(cHost.Pump(Function() server.Printed("media close 1 101 1 ")))
-            openlive(host, 1002)
+            host.OpenLive(1002)
             Assert.True(server.Printed("media open 1 101 2 "))
         End Using
     End Sub
@@ -58,7 +50,7 @@ Public Class LiveTests
     <Fact>
     Public Sub DigitalZoomButtonsKeysArrowsAndDragging()
         Using server As New cServerProcess, host As cHost = cHost.SignedIn("admin", 5)
-            Dim viewer As ucLiveViewer2 = openlive(host, 1001)
+            Dim viewer As ucLiveViewer2 = host.OpenLive(1001)
             Dim source As Func(Of Rectangle) = Function() New Rectangle(CInt(cHost.[Get](viewer, "sourcex")), CInt(cHost.[Get](viewer, "sourcey")), CInt(cHost.[Get](viewer, "sourcewidth")), CInt(cHost.[Get](viewer, "sourceheight")))
             Assert.Equal(New Rectangle(0, 0, 320, 240), source())
             host.Call("UcImageButton1_MouseDown", host.Member("UcImageButton1"), New MouseEventArgs(MouseButtons.Left, 1, 0, 0, 0))
@@ -82,7 +74,7 @@ Public Class LiveTests
     <Fact>
     Public Sub PtzCommandsUseTheSpeedTableAndThePriority()
         Using server As New cServerProcess, host As cHost = cHost.SignedIn("admin", 5)
-            Dim viewer As ucLiveViewer2 = openlive(host, 1002)
+            Dim viewer As ucLiveViewer2 = host.OpenLive(1002)
             Dim presets As ComboBox = CType(host.Control("ComboBox1"), ComboBox)
             Assert.Equal({"1 - Gate", "2 - Road"}, presets.Items.Cast(Of String).ToArray)
             Dim surface As Control = CType(cHost.[Get](viewer, "IcImageSurface1"), Control)
@@ -105,7 +97,7 @@ Public Class LiveTests
     <Fact>
     Public Sub OutputButtonPulsesItsOutput()
         Using server As New cServerProcess, host As cHost = cHost.SignedIn("admin", 5)
-            openlive(host, 1001)
+            host.OpenLive(1001)
             CType(host.Member("NumericUpDown2"), NumericUpDown).Value = 7
             CType(host.Control("Button11"), Button).PerformClick()
             Assert.True(cHost.Pump(Function() server.Printed("output pulse 1 7 7")))
@@ -115,7 +107,7 @@ Public Class LiveTests
     <Fact>
     Public Sub SnapshotSavesTheFrameNamedByItsTime()
         Using server As New cServerProcess, host As cHost = cHost.SignedIn("admin", 5)
-            Dim viewer As ucLiveViewer2 = openlive(host, 1001)
+            Dim viewer As ucLiveViewer2 = host.OpenLive(1001)
             viewer.RefuseVideo = True
             mMain.localsnapshotfolder = Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "snapshots" & Guid.NewGuid.ToString("N")) & "\"
             Dim time As Long = frametime(viewer)
@@ -140,7 +132,7 @@ Public Class LiveTests
             host.Control("TextBox4").Text = " pictures "
             CType(host.Control("Button2"), Button).PerformClick()
             Assert.Equal("pictures\", mMain.localsnapshotfolder)
-            Dim viewer As ucLiveViewer2 = openlive(host, 1001)
+            Dim viewer As ucLiveViewer2 = host.OpenLive(1001)
             Assert.True(server.Printed("media open 1 101 1 ") AndAlso server.Printed(" 1 3 1"))
             ' Without the aspect ratio the frame fills the panel.
             Assert.Equal(New Size(240, 212), CType(cHost.[Get](viewer, "IcImageSurface1"), Control).Size)
@@ -150,7 +142,7 @@ Public Class LiveTests
     <Fact>
     Public Sub FullScreenByMenuLeftByEnterOrDoubleClick()
         Using server As New cServerProcess, host As cHost = cHost.SignedIn("admin", 5)
-            Dim viewer As ucLiveViewer2 = openlive(host, 1001)
+            Dim viewer As ucLiveViewer2 = host.OpenLive(1001)
             host.Call("menuitemfull_Click", Nothing, EventArgs.Empty)
             Assert.Null(host.Form.Menu)
             Assert.False(host.Control("panelvideoliveptz").Visible)

@@ -4,10 +4,7 @@ Public Class PushTests
 
     Private Function live(ByVal server As cServerProcess, ByVal user As String, ByVal devices As Integer, ByVal tag As Integer) As cHost
         Dim host As cHost = cHost.SignedIn(user, devices)
-        host.SelectDevice(tag)
-        host.Call("selectcontents", 1, 0)
-        Dim viewer As ucLiveViewer2 = CType(host.Member("UcLiveViewer21"), ucLiveViewer2)
-        Assert.True(cHost.Pump(Function() viewer.MediaStatus = 2))
+        host.OpenLive(tag)
         Return host
     End Function
 

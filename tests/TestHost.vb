@@ -176,6 +176,15 @@ Public Class cHost
         Return host
     End Function
 
+    ''' <summary>Selects the device and opens Live; returns the viewer once its first frame is laid out.</summary>
+    Public Function OpenLive(ByVal tag As Integer) As ucLiveViewer2
+        SelectDevice(tag)
+        [Call]("selectcontents", 1, 0)
+        Dim viewer As ucLiveViewer2 = CType(Member("UcLiveViewer21"), ucLiveViewer2)
+        Assert.True(Pump(Function() viewer.MediaStatus = 2 AndAlso CBool([Get](viewer, "nativesizeflag") = 1)))
+        Return viewer
+    End Function
+
     Public Function Tree() As TreeView
         Return CType(Control("TreeView1"), TreeView)
     End Function
