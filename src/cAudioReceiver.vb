@@ -67,10 +67,10 @@ Public Class cAudioReceiver
         Select Case mMain.servers(Me.servercontext).profile
             Case "LOCAL", "DEFAULT"
                 server = mMain.servers(Me.servercontext).lanaddress
-                ' LAN profiles use port 8502 at both ends. REMOTE uses the server's wanport at
+                ' LAN profiles use SERVERPORT at both ends. REMOTE uses the server's wanport at
                 ' both ends.
-                localendpoint = New IPEndPoint(IPAddress.Any, 8502)
-                remoteendpoint = New IPEndPoint(IPAddress.Parse(server), 8502)
+                localendpoint = New IPEndPoint(IPAddress.Any, mMain.SERVERPORT)
+                remoteendpoint = New IPEndPoint(IPAddress.Parse(server), mMain.SERVERPORT)
                 mediareceiver = mNetManager.CreateTCPReceiver(localendpoint, remoteendpoint)
             Case "REMOTE"
                 server = mMain.servers(Me.servercontext).wanaddress2

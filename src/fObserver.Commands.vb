@@ -140,7 +140,7 @@ Partial Public Class fObserver
         openmaincommander()
 
         mMain.maincommander.SetConnectionParams(2, mMain.connectiondeskey, mMain.connectiondesiv, mMain.connectionaeskey, mMain.connectionaesiv)
-        mMain.maincommander.Connect(loginserver, 8501, "")
+        mMain.maincommander.Connect(loginserver, ADMINISTRATORPORT, "")
     End Sub
 
     Private Sub openmaincommander()

@@ -466,7 +466,7 @@ Partial Public Class fObserver
     arguments(2) = cMConvert.ToString(deviceid)
     arguments(3) = cMConvert.ToString(presetid)
     arguments(4) = "0"
-    arguments(5) = cMConvert.ToString(80)
+    arguments(5) = cMConvert.ToString(DEFAULTSPEED)
     arguments(6) = cMConvert.ToString(globaluserid)
     arguments(7) = cMConvert.ToString(globaluserinternalid)
     arguments(8) = cMConvert.ToString(activeptzpriority)

@@ -224,9 +224,9 @@ Partial Public Class fObserver
 
                 Dim newwanaddress As String = updatewan(madministratordataset.SERVERS(h).wanaddress)
                 Dim newwanport As Integer = getnetworkport(newwanaddress, servers(k - 1).wanaddress2)
-                ' A port of 0 means the WAN address carried no port, so the default 8502 is used.
+                ' A port of 0 means the WAN address carried no port, so the default SERVERPORT is used.
                 If newwanport = 0 Then
-                    servers(k - 1).wanport = 8502
+                    servers(k - 1).wanport = SERVERPORT
                 Else
                     servers(k - 1).wanport = newwanport
                 End If
@@ -243,8 +243,7 @@ Partial Public Class fObserver
             Next
         End If
 
-        ' 720000 ms is 12 minutes between demo reminders.
-        Me.demotimer.Interval = 720000
+        Me.demotimer.Interval = DEMOINTERVAL
         Me.demotimer.Enabled = True
 
         'Note2.0: servers dimension changed as a whole
@@ -262,9 +261,9 @@ Partial Public Class fObserver
 
                     Case "LOCAL", "DEFAULT"
                         commanders(k).SetConnectionParams(3, connectiondeskey, connectiondesiv, connectionaeskey, connectionaesiv)
-                        ' LAN connections always use port 8502. The stored WAN port is used only
+                        ' LAN connections always use SERVERPORT. The stored WAN port is used only
                         ' for REMOTE profiles.
-                        commanders(k).Connect(servers(k).lanaddress, 8502, String.Empty)
+                        commanders(k).Connect(servers(k).lanaddress, SERVERPORT, String.Empty)
 
                     Case "REMOTE"
                         commanders(k).SetConnectionParams(3, connectiondeskey, connectiondesiv, connectionaeskey, connectionaesiv)
@@ -313,7 +312,7 @@ Partial Public Class fObserver
         Select Case servers(servercontext).profile
             Case "LOCAL", "DEFAULT"
                 commanders(servercontext).SetConnectionParams(3, connectiondeskey, connectiondesiv, connectionaeskey, connectionaesiv)
-                commanders(servercontext).Connect(servers(servercontext).lanaddress, 8502, String.Empty)
+                commanders(servercontext).Connect(servers(servercontext).lanaddress, SERVERPORT, String.Empty)
             Case "REMOTE"
                 commanders(servercontext).SetConnectionParams(3, connectiondeskey, connectiondesiv, connectionaeskey, connectionaesiv)
                 commanders(servercontext).Connect(servers(servercontext).wanaddress2, servers(servercontext).wanport, String.Empty)

@@ -43,7 +43,7 @@ Public Module mMain
         Public serverdataset As New cMServerDataSet
         Public WithEvents serverwatchdog As New Windows.Forms.Timer
         Sub New()
-            serverwatchdog.Interval = 30000 '30 secs
+            serverwatchdog.Interval = RECONNECTINTERVAL
             serverwatchdog.Enabled = False
         End Sub
         Private Sub serverwatchdog_Tick(ByVal sender As Object, ByVal e As System.EventArgs) Handles serverwatchdog.Tick

@@ -53,7 +53,7 @@ Public Module mCommon
             ' Int floors the quotient of the floating-point division, giving the zero-based server
             ' block.
             temp1serverid = CInt(Int(eventsourceid / (256 * MAXSERVERS1)))
-            tempid1 = eventsourceid - (temp1serverid * 999 * 256)
+            tempid1 = eventsourceid - (temp1serverid * MAXSERVERS1 * 256)
             temp2deviceid = Int((tempid1) / 256)
             temp3devicesourceid = tempid1 - (temp2deviceid * 256)
             serverid = CShort(temp1serverid + 1)
@@ -62,7 +62,7 @@ Public Module mCommon
         Else
             eventsourceid = eventsourceid - 260000000
             temp1serverid = CInt(Int(eventsourceid / (256 * MAXDEVICESPERSERVERREALB)))
-            tempid1 = eventsourceid - (temp1serverid * 128 * 256)
+            tempid1 = eventsourceid - (temp1serverid * MAXDEVICESPERSERVERREALB * 256)
             temp2deviceid = Int((tempid1) / 256)
             temp3devicesourceid = tempid1 - (temp2deviceid * 256)
             serverid = CShort(temp1serverid + 1000)

@@ -366,8 +366,8 @@ Public Class ucLiveViewer2
         Select Case profile
             Case "LOCAL", "DEFAULT"
                 localip = servers(servercontext).lanaddress
-                localendpoint = New System.Net.IPEndPoint(IPAddress.Any, 8502)
-                remoteendpoint = New System.Net.IPEndPoint(IPAddress.Parse(localip), 8502)
+                localendpoint = New System.Net.IPEndPoint(IPAddress.Any, SERVERPORT)
+                remoteendpoint = New System.Net.IPEndPoint(IPAddress.Parse(localip), SERVERPORT)
                 mediareceiver = mNetManager.CreateTCPReceiver(localendpoint, remoteendpoint)
             ' REMOTE uses the WAN address and the configured WAN port on both ends.
             Case "REMOTE"
