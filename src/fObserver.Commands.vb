@@ -266,14 +266,14 @@ Partial Public Class fObserver
                     Case "get"
                         Select Case values(4)
                             Case "madministrator"
-                                Dim madministrator As String = values(5)
-                                Dim datasetversion As Long = 0
+                                Dim madministratorxml As String = values(5)
+                                Dim sessionid As Long = 0
                                 ' Trailing fields are optional. Each is read only when UBound
                                 ' shows it was sent; otherwise the default above stays. Fields
                                 ' read without such a check are required, and a shorter message
                                 ' throws IndexOutOfRangeException on the form's thread.
-                                If UBound(values) >= 6 Then datasetversion = cMConvert.ToLong(values(6))
-                                handledatasetgetmadministrator(madministrator, datasetversion)
+                                If UBound(values) >= 6 Then sessionid = cMConvert.ToLong(values(6))
+                                handledatasetgetmadministrator(madministratorxml, sessionid)
                         End Select
                 End Select
 
@@ -318,63 +318,63 @@ Partial Public Class fObserver
                         handleuserlogin(login, channelid, channeltype, name, password, address, builddate, clientcontext1, profile, rights, rightsgroup, group, counts, numgroup, numdevice, datasetversion, parameters, nologin)
 
                     Case "rights"
-                        ' Indexes 4 to 7 are required. clientcontext2 stays 0 when the sender
+                        ' Indexes 4 to 7 are required. recordlimit stays 0 when the sender
                         ' stops at index 7.
-                        Dim clientcontext1 As Integer = cMConvert.ToInteger(values(4))
-                        Dim channelid As Integer = cMConvert.ToInteger(values(5))
-                        Dim rights As String = values(6)
-                        Dim datasetversion As Integer = cMConvert.ToInteger(values(7))
-                        Dim clientcontext2 As Integer = 0
+                        Dim userid As Integer = cMConvert.ToInteger(values(4))
+                        Dim userinternalid As Integer = cMConvert.ToInteger(values(5))
+                        Dim permission As String = values(6)
+                        Dim ptzpriority As Integer = cMConvert.ToInteger(values(7))
+                        Dim recordlimit As Integer = 0
 
-                        If UBound(values) >= 8 Then clientcontext2 = cMConvert.ToInteger(values(8))
+                        If UBound(values) >= 8 Then recordlimit = cMConvert.ToInteger(values(8))
 
-                        handleuserrights(clientcontext1, channelid, rights, datasetversion, clientcontext2)
+                        handleuserrights(userid, userinternalid, permission, ptzpriority, recordlimit)
 
                     Case "rightsgroup"
-                        Dim clientcontext1 As Integer = cMConvert.ToInteger(values(4))
-                        Dim groupid As Integer = cMConvert.ToInteger(values(5))
-                        Dim rights As String = values(6)
-                        Dim datasetversion As Integer = cMConvert.ToInteger(values(7))
-                        Dim clientcontext2 As Integer = 0
+                        Dim groupid As Integer = cMConvert.ToInteger(values(4))
+                        Dim groupinternalid As Integer = cMConvert.ToInteger(values(5))
+                        Dim permission As String = values(6)
+                        Dim ptzpriority As Integer = cMConvert.ToInteger(values(7))
+                        Dim recordlimit As Integer = 0
 
-                        If UBound(values) >= 8 Then clientcontext2 = cMConvert.ToInteger(values(8))
+                        If UBound(values) >= 8 Then recordlimit = cMConvert.ToInteger(values(8))
 
-                        handleuserrightsgroup(clientcontext1, groupid, rights, datasetversion, clientcontext2)
+                        handleuserrightsgroup(groupid, groupinternalid, permission, ptzpriority, recordlimit)
 
                     Case "addgroup"
-                        Dim clientcontext1 As Integer = cMConvert.ToInteger(values(4))
-                        Dim channelid2 As Integer = cMConvert.ToInteger(values(5))
-                        Dim channelname2 As String = values(6)
-                        Dim channeladdress2 As String = values(7)
+                        Dim id As Integer = cMConvert.ToInteger(values(4))
+                        Dim internalid As Integer = cMConvert.ToInteger(values(5))
+                        Dim name As String = values(6)
+                        Dim group As String = values(7)
 
-                        handleuseraddgroup(clientcontext1, channelid2, channelname2, channeladdress2)
+                        handleuseraddgroup(id, internalid, name, group)
 
                     Case "removegroup"
-                        Dim clientcontext1 As Integer = cMConvert.ToInteger(values(4))
+                        Dim groupid As Integer = cMConvert.ToInteger(values(4))
 
-                        handleuserremovegroup(clientcontext1)
+                        handleuserremovegroup(groupid)
 
                     Case "updategroup"
-                        Dim clientcontext1 As Integer = cMConvert.ToInteger(values(4))
-                        Dim groupid As Integer = cMConvert.ToInteger(values(5))
-                        Dim datasetversion As Integer = cMConvert.ToInteger(values(6))
-                        Dim configuration As String = values(7)
-                        Dim counts As String = values(8)
+                        Dim userid As Integer = cMConvert.ToInteger(values(4))
+                        Dim userinternalid As Integer = cMConvert.ToInteger(values(5))
+                        Dim staticgroupid As Integer = cMConvert.ToInteger(values(6))
+                        Dim dynamicgroupids As String = values(7)
+                        Dim dynamicgroupschedule As String = values(8)
 
-                        handleuserupdategroup(clientcontext1, groupid, datasetversion, configuration, counts)
+                        handleuserupdategroup(userid, userinternalid, staticgroupid, dynamicgroupids, dynamicgroupschedule)
 
                     Case "dynamicgroup"
-                        Dim clientcontext1 As Integer = cMConvert.ToInteger(values(4))
-                        Dim channelid As Integer = cMConvert.ToInteger(values(5))
-                        Dim channeltype As Integer = cMConvert.ToInteger(values(6))
+                        Dim groupid As Integer = cMConvert.ToInteger(values(4))
+                        Dim userid As Integer = cMConvert.ToInteger(values(5))
+                        Dim userinternalid As Integer = cMConvert.ToInteger(values(6))
 
-                        handleuserdynamicgroup(clientcontext1, channelid, channeltype)
+                        handleuserdynamicgroup(groupid, userid, userinternalid)
 
                     Case "logoff"
-                        Dim clientcontext1 As Integer = cMConvert.ToInteger(values(4))
-                        Dim channelid As Integer = cMConvert.ToInteger(values(5))
+                        Dim userid As Integer = cMConvert.ToInteger(values(4))
+                        Dim userinternalid As Integer = cMConvert.ToInteger(values(5))
 
-                        handleuserlogoff(clientcontext1, channelid)
+                        handleuserlogoff(userid, userinternalid)
                 End Select
         End Select
     End Sub
@@ -464,11 +464,11 @@ Partial Public Class fObserver
                     Case "get"
                         Select Case values(4)
                             Case "mserver"
-                                Dim defnative As String = values(5)
-                                Dim macceptnative As String = String.Empty
-                                If UBound(values) >= 6 Then macceptnative = values(6)
+                                Dim serverxml As String = values(5)
+                                Dim control As String = String.Empty
+                                If UBound(values) >= 6 Then control = values(6)
 
-                                handledatasetgetmserver(servercontext, defnative, macceptnative)
+                                handledatasetgetmserver(servercontext, serverxml, control)
                         End Select
                 End Select
 
@@ -476,75 +476,74 @@ Partial Public Class fObserver
                 Select Case values(3)
                     Case "add"
                         ' Indexes 4 to 15 are all required here.
-                        Dim channelid As Short = cMConvert.ToShort(values(4))
-                        Dim channelname As String = values(5)
-                        Dim channelsetuptype As Integer = cMConvert.ToInteger(values(6))
-                        Dim groupname As String = values(7)
-                        Dim profile As Integer = cMConvert.ToInteger(values(8))
-                        Dim profilename As String = values(9)
-                        Dim address As String = values(10)
-                        Dim devicestatus As Integer = cMConvert.ToInteger(values(11))
-                        Dim channeltype As Integer = cMConvert.ToInteger(values(12))
-                        Dim networkstatus As Integer = cMConvert.ToInteger(values(13))
-                        Dim securitystatus As Integer = cMConvert.ToInteger(values(14))
-                        Dim parameters As String = values(15)
+                        Dim deviceid As Short = cMConvert.ToShort(values(4))
+                        Dim devicename As String = values(5)
+                        Dim devicetypeid As Integer = cMConvert.ToInteger(values(6))
+                        Dim address As String = values(7)
+                        Dim port As Integer = cMConvert.ToInteger(values(8))
+                        Dim username As String = values(9)
+                        Dim password As String = values(10)
+                        Dim ptz As Integer = cMConvert.ToInteger(values(11))
+                        Dim mediatypeid As Integer = cMConvert.ToInteger(values(12))
+                        Dim primaryframerate As Integer = cMConvert.ToInteger(values(13))
+                        Dim secondaryframerate As Integer = cMConvert.ToInteger(values(14))
+                        Dim token As String = values(15)
 
-                        handledeviceadd(servercontext, channelid, channelname, channelsetuptype, groupname, profile, profilename, address, devicestatus, channeltype, networkstatus, securitystatus, parameters)
+                        handledeviceadd(servercontext, deviceid, devicename, devicetypeid, address, port, username, password, ptz, mediatypeid, primaryframerate, secondaryframerate, token)
 
                     Case "removebatch"
-                        Dim deletechannelids As String = values(4)
+                        Dim deviceids As String = values(4)
 
-                        handledeviceremovebatch(servercontext, deletechannelids)
+                        handledeviceremovebatch(servercontext, deviceids)
 
                     Case "update"
                         Select Case values(4)
                             Case "videostream"
-                                Dim streamid As Integer = cMConvert.ToInteger(values(5))
-                                Dim streamhandle As String = values(6)
-                                Dim frameratereductionfactor As Integer = cMConvert.ToInteger(values(7))
-                                Dim frameratenumerator As Integer = cMConvert.ToInteger(values(8))
-                                Dim framerateextra As Integer = cMConvert.ToInteger(values(9))
-                                Dim framerateinterval As Integer = cMConvert.ToInteger(values(10))
-                                Dim framerateminutes As Integer = cMConvert.ToInteger(values(11))
-                                Dim channelid As Integer = cMConvert.ToInteger(values(12))
-                                Dim channelname As String = values(13)
-                                Dim arpositionx As Integer = cMConvert.ToInteger(values(14))
-                                Dim arpositiony As Integer = cMConvert.ToInteger(values(15))
-                                Dim arwidth As Integer = cMConvert.ToInteger(values(16))
-                                Dim arheight As Integer = cMConvert.ToInteger(values(17))
-                                Dim resolvedchannelstatus As Integer = cMConvert.ToInteger(values(18))
-                                Dim framerateconfiguration As Integer = 0
-                                Dim framerateconfigurationname As String = String.Empty
+                                Dim mode As Integer = cMConvert.ToInteger(values(5))
+                                Dim deviceids As String = values(6)
+                                Dim mediatypeid As Integer = cMConvert.ToInteger(values(7))
+                                Dim resolutionid As Integer = cMConvert.ToInteger(values(8))
+                                Dim framerate As Integer = cMConvert.ToInteger(values(9))
+                                Dim primaryframerate As Integer = cMConvert.ToInteger(values(10))
+                                Dim secondaryframerate As Integer = cMConvert.ToInteger(values(11))
+                                Dim compression As Integer = cMConvert.ToInteger(values(12))
+                                Dim profile As String = values(13)
+                                Dim bitrate As Integer = cMConvert.ToInteger(values(14))
+                                Dim maxbitrate As Integer = cMConvert.ToInteger(values(15))
+                                Dim bitratepriority As Integer = cMConvert.ToInteger(values(16))
+                                Dim rotation As Integer = cMConvert.ToInteger(values(17))
+                                Dim customstream As Integer = cMConvert.ToInteger(values(18))
+                                Dim virtual As Integer = 0
+                                Dim token As String = String.Empty
 
                                 ' Optional from index 19. A 19-field message keeps
-                                ' framerateconfiguration at 0 and its name empty.
-                                If UBound(values) >= 19 Then framerateconfiguration = cMConvert.ToInteger(values(19))
-                                If UBound(values) >= 20 Then framerateconfigurationname = values(20)
+                                ' virtual at 0 and token empty.
+                                If UBound(values) >= 19 Then virtual = cMConvert.ToInteger(values(19))
+                                If UBound(values) >= 20 Then token = values(20)
 
-                                handledeviceupdatevideostream(servercontext, streamid, streamhandle, frameratereductionfactor, frameratenumerator, framerateextra, framerateinterval, framerateminutes, channelid, channelname, arpositionx, arpositiony, arwidth, arheight, resolvedchannelstatus, framerateconfiguration, framerateconfigurationname)
+                                handledeviceupdatevideostream(servercontext, mode, deviceids, mediatypeid, resolutionid, framerate, primaryframerate, secondaryframerate, compression, profile, bitrate, maxbitrate, bitratepriority, rotation, customstream, virtual, token)
 
                             Case "configuration"
-                                Dim streamid As Integer = cMConvert.ToInteger(values(5))
-                                Dim streamhandle As String = values(6)
-                                Dim channelname As String = values(7)
-                                Dim channelid As Integer = cMConvert.ToInteger(values(8))
-                                Dim channeltype As Integer = cMConvert.ToInteger(values(9))
-                                Dim channelstatus As Integer = cMConvert.ToInteger(values(10))
-                                Dim resolvedchannelstatus As Integer = cMConvert.ToInteger(values(11))
-                                Dim aspectratio As String = values(12)
-                                Dim aspectratioautosize As Integer = cMConvert.ToInteger(values(13))
-                                Dim aspectratioexplicit As Integer = cMConvert.ToInteger(values(14))
-                                Dim layoutstatus As Integer = cMConvert.ToInteger(values(15))
-                                Dim profile As Integer = 0
-                                Dim controlstatus As Integer = 0
-                                Dim autofocus As Integer = 0
+                                Dim mode As Integer = cMConvert.ToInteger(values(5))
+                                Dim deviceids As String = values(6)
+                                Dim devicename As String = values(7)
+                                Dim ptz As Integer = cMConvert.ToInteger(values(8))
+                                Dim recordingruleid As Integer = cMConvert.ToInteger(values(9))
+                                Dim audiomode As Integer = cMConvert.ToInteger(values(10))
+                                Dim persistent As Integer = cMConvert.ToInteger(values(11))
+                                Dim geofontset As String = values(12)
+                                Dim geosymbol As Integer = cMConvert.ToInteger(values(13))
+                                Dim geocolor As Integer = cMConvert.ToInteger(values(14))
+                                Dim usessl As Integer = cMConvert.ToInteger(values(15))
+                                Dim audiodeviceid As Integer = 0
+                                Dim recordoffset As Integer = 0
 
-                                ' profile needs at least 17 fields and autofocus at least 19.
+                                ' audiodeviceid needs at least 17 fields and recordoffset at least 19.
                                 ' Index 17 is not read.
-                                If UBound(values) >= 16 Then profile = cMConvert.ToInteger(values(16))
-                                If UBound(values) >= 18 Then autofocus = cMConvert.ToInteger(values(18))
+                                If UBound(values) >= 16 Then audiodeviceid = cMConvert.ToInteger(values(16))
+                                If UBound(values) >= 18 Then recordoffset = cMConvert.ToInteger(values(18))
 
-                                handledeviceupdateconfiguration(servercontext, streamid, streamhandle, channelname, channelid, channeltype, channelstatus, resolvedchannelstatus, aspectratio, aspectratioautosize, aspectratioexplicit, layoutstatus, profile, autofocus)
+                                handledeviceupdateconfiguration(servercontext, mode, deviceids, devicename, ptz, recordingruleid, audiomode, persistent, geofontset, geosymbol, geocolor, usessl, audiodeviceid, recordoffset)
 
                         End Select
                 End Select
@@ -553,14 +552,14 @@ Partial Public Class fObserver
                 Select Case values(3)
 
                     Case "setpreset"
-                        Dim channelid As Short = cMConvert.ToShort(values(4))
+                        Dim deviceid As Short = cMConvert.ToShort(values(4))
                         Dim presetid As Short = cMConvert.ToShort(values(5))
                         Dim presettype As Short = cMConvert.ToShort(values(6))
                         Dim presetname As String = values(7)
-                        Dim pan As Integer = cMConvert.ToInteger(values(8))
-                        Dim tilt As Integer = cMConvert.ToInteger(values(9))
+                        Dim userid As Integer = cMConvert.ToInteger(values(8))
+                        Dim userinternalid As Integer = cMConvert.ToInteger(values(9))
 
-                        handleptzconfigsetpreset(servercontext, channelid, presetid, presettype, presetname, pan, tilt)
+                        handleptzconfigsetpreset(servercontext, deviceid, presetid, presettype, presetname, userid, userinternalid)
 
                 End Select
 
@@ -568,37 +567,37 @@ Partial Public Class fObserver
                 Select Case values(3)
 
                     Case "restrict"
-                        Dim restrictive As Integer = cMConvert.ToInteger(values(4))
-                        Dim restrictivecauses As Integer = cMConvert.ToInteger(values(5))
-                        Dim macceptnative As String = values(6)
-                        Dim macceptpresets As String = values(7)
-                        Dim maccepttranscode As String = values(8)
-                        Dim macceptcrypted As String = ""
-                        ' macceptcrypted stays empty when the sender stops at index 8.
-                        If UBound(values) >= 9 Then macceptcrypted = values(9)
+                        Dim userid As Integer = cMConvert.ToInteger(values(4))
+                        Dim userinternalid As Integer = cMConvert.ToInteger(values(5))
+                        Dim devices As String = values(6)
+                        Dim permissions As String = values(7)
+                        Dim ptzpriorities As String = values(8)
+                        Dim recordlimits As String = ""
+                        ' recordlimits stays empty when the sender stops at index 8.
+                        If UBound(values) >= 9 Then recordlimits = values(9)
 
-                        handlesystemrestrict(servercontext, restrictive, restrictivecauses, macceptnative, macceptpresets, maccepttranscode, macceptcrypted)
+                        handlesystemrestrict(servercontext, userid, userinternalid, devices, permissions, ptzpriorities, recordlimits)
 
                 End Select
             Case "media"
                 Select Case values(3)
 
                     Case "loadstatsm"
-                        Dim channelid As Short = cMConvert.ToShort(values(4))
-                        Dim minute As Integer = cMConvert.ToInteger(values(5))
-                        Dim statsm As Long = cMConvert.ToLong(values(6))
-                        Dim datasetversion As String = values(7)
+                        Dim deviceid As Short = cMConvert.ToShort(values(4))
+                        Dim usercontext As Integer = cMConvert.ToInteger(values(5))
+                        Dim sessionid As Long = cMConvert.ToLong(values(6))
+                        Dim readdata As String = values(7)
 
-                        handlemedialoadstatsm(servercontext, channelid, minute, statsm, datasetversion)
+                        handlemedialoadstatsm(servercontext, deviceid, usercontext, sessionid, readdata)
 
                     Case "loadeventsm"
-                        Dim channelid As Short = cMConvert.ToShort(values(4))
-                        Dim eventid As Long = cMConvert.ToLong(values(5))
-                        Dim eventminute As Long = cMConvert.ToLong(values(6))
-                        Dim eventsm As Long = cMConvert.ToLong(values(7))
-                        Dim datasetversion As String = values(8)
+                        Dim deviceid As Short = cMConvert.ToShort(values(4))
+                        Dim firststamp As Long = cMConvert.ToLong(values(5))
+                        Dim laststamp As Long = cMConvert.ToLong(values(6))
+                        Dim sessionid As Long = cMConvert.ToLong(values(7))
+                        Dim eventdata As String = values(8)
 
-                        handlemedialoadeventsm(servercontext, channelid, eventid, eventminute, eventsm, datasetversion)
+                        handlemedialoadeventsm(servercontext, deviceid, firststamp, laststamp, sessionid, eventdata)
 
                 End Select
         End Select
