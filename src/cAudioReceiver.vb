@@ -73,7 +73,7 @@ Public Class cAudioReceiver
                 remoteendpoint = New IPEndPoint(IPAddress.Parse(server), mMain.SERVERPORT)
                 mediareceiver = mNetManager.CreateTCPReceiver(localendpoint, remoteendpoint)
             Case "REMOTE"
-                server = mMain.servers(Me.servercontext).wanaddress2
+                server = mMain.servers(Me.servercontext).wanaddress
                 localendpoint = New IPEndPoint(IPAddress.Any, mMain.servers(Me.servercontext).wanport)
                 remoteendpoint = New IPEndPoint(IPAddress.Parse(server), mMain.servers(Me.servercontext).wanport)
                 mediareceiver = mNetManager.CreateTCPReceiver(localendpoint, remoteendpoint)

@@ -9,8 +9,8 @@ Imports System.Threading
 ''' </summary>
 Public Class cMobileCommander
 
-    Public Event Status1(ByVal sender As cMobileCommander, ByVal result As Integer, ByVal address As String, ByVal servercontext As Short)
-    Public Event Status2(ByVal sender As cMobileCommander, ByVal clientcontext As Short, ByVal servercontext As Short)
+    Public Event ConnectStatus(ByVal sender As cMobileCommander, ByVal result As Integer, ByVal address As String, ByVal servercontext As Short)
+    Public Event Disconnected(ByVal sender As cMobileCommander, ByVal clientcontext As Short, ByVal servercontext As Short)
     Public Event Command(ByVal sender As cMobileCommander, ByVal values() As String, ByVal clientcontext As Short, ByVal servercontext As Short)
 
     Private Const CONNECTTIMEOUT As Integer = 5000
@@ -23,7 +23,7 @@ Public Class cMobileCommander
     Private connectiontype As Integer
     Private crypt As cCrypt
     Private state As New cMobileCommState
-    Private remoteaddress As String = String.Empty
+    Private connectedaddress As String = String.Empty
     Private closing As Boolean
 
     Public Sub New(ByVal clientcontext As Short, ByVal product As String, ByVal application As String, ByVal servercontext As Short)
@@ -45,14 +45,14 @@ Public Class cMobileCommander
         End Get
     End Property
 
-    Public ReadOnly Property RemoteAddress2() As String
+    Public ReadOnly Property RemoteAddress() As String
         Get
-            Return remoteaddress
+            Return connectedaddress
         End Get
     End Property
 
     ''' <summary>
-    ''' Resolves and connects on a worker thread, then raises Status1 with 0 (connected), -1 (name
+    ''' Resolves and connects on a worker thread, then raises ConnectStatus with 0 (connected), -1 (name
     ''' not found) or -2 (refused or no answer).
     ''' </summary>
     Public Sub Connect(ByVal address As String, ByVal port As Integer, ByVal proxy As String)
@@ -69,7 +69,7 @@ Public Class cMobileCommander
             addresses = New IPAddress() {}
         End Try
         If UBound(addresses) = -1 Then
-            RaiseEvent Status1(Me, -1, address, servercontext)
+            RaiseEvent ConnectStatus(Me, -1, address, servercontext)
             Return
         End If
 
@@ -83,7 +83,7 @@ Public Class cMobileCommander
             socket.Send(BitConverter.GetBytes(connectiontype))
         Catch ex As Exception
             socket.Close()
-            RaiseEvent Status1(Me, -2, address, servercontext)
+            RaiseEvent ConnectStatus(Me, -2, address, servercontext)
             Return
         End Try
 
@@ -93,9 +93,9 @@ Public Class cMobileCommander
         End If
         state.commandsocket = socket
         state.commandsender = New cMobileSocketSender(socket, SocketType.Stream)
-        remoteaddress = CType(socket.RemoteEndPoint, IPEndPoint).Address.ToString
+        connectedaddress = CType(socket.RemoteEndPoint, IPEndPoint).Address.ToString
         state.connected = 1
-        RaiseEvent Status1(Me, 0, address, servercontext)
+        RaiseEvent ConnectStatus(Me, 0, address, servercontext)
         receivecore(socket)
     End Sub
 
@@ -111,7 +111,7 @@ Public Class cMobileCommander
         If state.connected = 1 Then
             state.connected = 0
             socket.Close()
-            If Not closing Then RaiseEvent Status2(Me, clientcontext, servercontext)
+            If Not closing Then RaiseEvent Disconnected(Me, clientcontext, servercontext)
         End If
     End Sub
 

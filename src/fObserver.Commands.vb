@@ -8,12 +8,12 @@ Partial Public Class fObserver
     Private loginserver As String
     Private loginip As String
 
-    Private mainconnectedeventhandler As mMain.Status1EventHandler
-    Private maindisconnectedeventhandler As mMain.Status2EventHandler
+    Private mainconnectedeventhandler As mMain.ConnectStatusEventHandler
+    Private maindisconnectedeventhandler As mMain.DisconnectedEventHandler
     Private maincommandeventhandler As mMain.CommandEventHandler
 
-    Private serverconnectedeventhandler As mMain.Status1EventHandler
-    Private serverdisconnectedeventhandler As mMain.Status2EventHandler
+    Private serverconnectedeventhandler As mMain.ConnectStatusEventHandler
+    Private serverdisconnectedeventhandler As mMain.DisconnectedEventHandler
     Private servercommandeventhandler As mMain.CommandEventHandler
 
 #End Region
@@ -147,9 +147,9 @@ Partial Public Class fObserver
         ' The new commander replaces maincommander. mainopened tells closemaincommander that there
         ' are handlers to remove.
         mMain.maincommander = New cMobileCommander(1, "nortevio", "observer", 0)
-        AddHandler mMain.maincommander.Status1, AddressOf mainconnectedhandler
+        AddHandler mMain.maincommander.ConnectStatus, AddressOf mainconnectedhandler
         AddHandler mMain.maincommander.Command, AddressOf maincommandhandler
-        AddHandler mMain.maincommander.Status2, AddressOf maindisconnectedhandler
+        AddHandler mMain.maincommander.Disconnected, AddressOf maindisconnectedhandler
         mMain.mainopened = True
     End Sub
 
@@ -159,9 +159,9 @@ Partial Public Class fObserver
             Exit Sub
         End If
 
-        RemoveHandler mMain.maincommander.Status1, AddressOf mainconnectedhandler
+        RemoveHandler mMain.maincommander.ConnectStatus, AddressOf mainconnectedhandler
         RemoveHandler mMain.maincommander.Command, AddressOf maincommandhandler
-        RemoveHandler mMain.maincommander.Status2, AddressOf maindisconnectedhandler
+        RemoveHandler mMain.maincommander.Disconnected, AddressOf maindisconnectedhandler
         mMain.maincommander.Close()
         mMain.mainopened = False
     End Sub
@@ -171,8 +171,8 @@ Partial Public Class fObserver
         ' already exist, since its WatchDog event is hooked here. The watchdog is hooked but not
         ' enabled here.
         mMain.commanders(servercontext) = New cMobileCommander(1, "nortevio", "observer", servercontext)
-        AddHandler mMain.commanders(servercontext).Status1, AddressOf serverconnectedhandler
-        AddHandler mMain.commanders(servercontext).Status2, AddressOf serverdisconnectedhandler
+        AddHandler mMain.commanders(servercontext).ConnectStatus, AddressOf serverconnectedhandler
+        AddHandler mMain.commanders(servercontext).Disconnected, AddressOf serverdisconnectedhandler
         AddHandler mMain.commanders(servercontext).Command, AddressOf servercommandhandler
         AddHandler mMain.servers(servercontext).WatchDog, AddressOf watchdoghandler
 
@@ -191,15 +191,15 @@ Partial Public Class fObserver
         ' Handlers are removed before Close, so any event raised during Close no longer reaches
         ' this form. Resetting opened makes a second call return early.
         RemoveHandler mMain.servers(servercontext).WatchDog, AddressOf watchdoghandler
-        RemoveHandler mMain.commanders(servercontext).Status1, AddressOf serverconnectedhandler
-        RemoveHandler mMain.commanders(servercontext).Status2, AddressOf serverdisconnectedhandler
+        RemoveHandler mMain.commanders(servercontext).ConnectStatus, AddressOf serverconnectedhandler
+        RemoveHandler mMain.commanders(servercontext).Disconnected, AddressOf serverdisconnectedhandler
         RemoveHandler mMain.commanders(servercontext).Command, AddressOf servercommandhandler
         mMain.commanders(servercontext).Close()
         mMain.servers(servercontext).opened = False
     End Sub
 
     Private Sub mainconnectedhandler(ByVal sender As cMobileCommander, ByVal result As Integer, ByVal address As String, ByVal servercontext As Short)
-        ' Posted with BeginInvoke so the work in mainconnectedhandler2 runs on the form's thread.
+        ' Posted with BeginInvoke so the work in mainconnectedinvoked runs on the form's thread.
         ' BeginInvoke returns at once and does not wait, so the handler may run after the
         ' commander has changed state.
         Me.BeginInvoke(mainconnectedeventhandler, result, servercontext)
@@ -213,7 +213,7 @@ Partial Public Class fObserver
         Me.BeginInvoke(maincommandeventhandler, sender, values, clientcontext, servercontext)
     End Sub
 
-    Private Sub mainconnectedhandler2(ByVal result As Integer, ByVal servercontext As Short)
+    Private Sub mainconnectedinvoked(ByVal result As Integer, ByVal servercontext As Short)
         ' Eight fields, indexes 0 to 7, since VB array bounds are inclusive.
         Dim values(7) As String
 
@@ -242,16 +242,16 @@ Partial Public Class fObserver
 
             ' Set as soon as the login is sent, before the server has answered it.
             mMain.globaladministratoronline = True
-            loginip = mMain.maincommander.RemoteAddress2
+            loginip = mMain.maincommander.RemoteAddress
         End If
     End Sub
 
-    Private Sub maindisconnectedhandler2(ByVal clientcontext As Short, ByVal servercontext As Short)
+    Private Sub maindisconnectedinvoked(ByVal clientcontext As Short, ByVal servercontext As Short)
         mMain.globaladministratoronline = False
         MsgBox(mMain.GetText("admindisconnected"), MsgBoxStyle.Exclamation, "NORTEVIO")
     End Sub
 
-    Private Sub maincommandhandler2(ByVal sender As cMobileCommander, ByVal values() As String, ByVal clientcontext As Short, ByVal servercontext As Short)
+    Private Sub maincommandinvoked(ByVal sender As cMobileCommander, ByVal values() As String, ByVal clientcontext As Short, ByVal servercontext As Short)
         ' A message posted with BeginInvoke can run after its connection dropped. Checking
         ' ServerConnected here drops such late messages.
         If sender.ServerConnected = False Then
@@ -381,7 +381,7 @@ Partial Public Class fObserver
 
     Private Sub serverconnectedhandler(ByVal sender As cMobileCommander, ByVal result As Integer, ByVal address As String, ByVal servercontext As Short)
         ' Only failures are posted to the form's thread. On success getserverdataset is called
-        ' directly, without BeginInvoke, on the thread that raised Status1.
+        ' directly, without BeginInvoke, on the thread that raised ConnectStatus.
         If result < 0 Then
             Me.BeginInvoke(serverconnectedeventhandler, result, servercontext)
             Exit Sub
@@ -398,7 +398,7 @@ Partial Public Class fObserver
         Me.BeginInvoke(servercommandeventhandler, sender, values, clientcontext, servercontext)
     End Sub
 
-    Private Sub serverconnectedhandler2(ByVal result As Integer, ByVal servercontext As Short)
+    Private Sub serverconnectedinvoked(ByVal result As Integer, ByVal servercontext As Short)
         Dim name As String = String.Empty
 
         If mMain.servers(servercontext) Is Nothing = True Then Exit Sub
@@ -407,7 +407,7 @@ Partial Public Class fObserver
         If result < 0 Then
             mMain.servers(servercontext).serverwatchdog.Enabled = True
         Else
-            ' Setting hasdataactual opens the gate in servercommandhandler2. hasdataonce is not
+            ' Setting hasdataactual opens the gate in servercommandinvoked. hasdataonce is not
             ' cleared on a later disconnect.
             mMain.servers(servercontext).online = True
             mMain.servers(servercontext).hasdataactual = True
@@ -423,12 +423,12 @@ Partial Public Class fObserver
         End If
     End Sub
 
-    Private Sub serverdisconnectedhandler2(ByVal clientcontext As Short, ByVal servercontext As Short)
+    Private Sub serverdisconnectedinvoked(ByVal clientcontext As Short, ByVal servercontext As Short)
         Dim name As String = String.Empty
 
         If mMain.servers(servercontext) Is Nothing = True Then Exit Sub
 
-        ' Clearing hasdataactual makes servercommandhandler2 drop everything except dataset
+        ' Clearing hasdataactual makes servercommandinvoked drop everything except dataset
         ' messages until the next successful connect.
         mMain.servers(servercontext).serverwatchdog.Enabled = True
         mMain.servers(servercontext).online = False
@@ -440,7 +440,7 @@ Partial Public Class fObserver
         End If
     End Sub
 
-    Private Sub servercommandhandler2(ByVal sender As cMobileCommander, ByVal values() As String, ByVal clientcontext As Short, ByVal servercontext As Short)
+    Private Sub servercommandinvoked(ByVal sender As cMobileCommander, ByVal values() As String, ByVal clientcontext As Short, ByVal servercontext As Short)
         If sender.ServerConnected = False Then
             Exit Sub
         End If

@@ -665,12 +665,12 @@ errorpoint:
     If recordlimit = -1 Then recordlimit = 0
     load = "0:" & cMConvert.ToString(recordlimit)
 
-    mainsessionid1 += 1
+    overviewsessionid += 1
     arguments(0) = "media"
     arguments(1) = "loadstatsm"
     arguments(2) = cMConvert.ToString(deviceid)
     arguments(3) = "0"
-    arguments(4) = cMConvert.ToString(mainsessionid1)
+    arguments(4) = cMConvert.ToString(overviewsessionid)
     arguments(5) = load
 
     If mMain.commanders(prepareservercontext).SendCommand(arguments, 0, False, 0, False) = -1 Then
@@ -690,13 +690,13 @@ errorpoint:
     recorddeviceid = applyrecordoffset(prepareservercontext, preparedeviceid, prepareoffset)
 
     ' A new session id is used for each events request.
-    mainsessionid2 += 1
+    eventssessionid += 1
     arguments(0) = "media"
     arguments(1) = "loadeventsm"
     arguments(2) = cMConvert.ToString(recorddeviceid)
     arguments(3) = cMConvert.ToString(eventsfirststamp)
     arguments(4) = cMConvert.ToString(eventslaststamp)
-    arguments(5) = cMConvert.ToString(mainsessionid2)
+    arguments(5) = cMConvert.ToString(eventssessionid)
 
     If commanders(prepareservercontext).SendCommand(arguments, 0, False, 0, False) = -1 Then
       MsgBox(GetText("commonservernotconnected"), MsgBoxStyle.Critical, "NORTEVIO")
@@ -714,9 +714,9 @@ errorpoint:
     Dim restricted As Boolean
     Dim activerestrictions As Dictionary(Of Short, Object)
 
-    ' Each overview request raises mainsessionid1. Any reply carrying a lower session id is out of
+    ' Each overview request raises overviewsessionid. Any reply carrying a lower session id is out of
     ' date and is dropped, so an older request cannot overwrite a newer result.
-    If sessionid < mainsessionid1 Then Return
+    If sessionid < overviewsessionid Then Return
 
     splits = ASplit(1, readdata)
 

@@ -118,7 +118,7 @@ Partial Public Class fObserver
         globaluserinternalid = userinternalid
         globalgroup = group
         globaledition = edition
-        globalpermission2 = permission
+        globalpermission = permission
         globalversiontype = versiontype
 
         globalhttpport = httpport
@@ -223,7 +223,7 @@ Partial Public Class fObserver
                 servers(k - 1).profile = mserverids(0).profile
 
                 Dim newwanaddress As String = updatewan(madministratordataset.SERVERS(h).wanaddress)
-                Dim newwanport As Integer = getnetworkport(newwanaddress, servers(k - 1).wanaddress2)
+                Dim newwanport As Integer = getnetworkport(newwanaddress, servers(k - 1).wanaddress)
                 ' A port of 0 means the WAN address carried no port, so the default SERVERPORT is used.
                 If newwanport = 0 Then
                     servers(k - 1).wanport = SERVERPORT
@@ -267,7 +267,7 @@ Partial Public Class fObserver
 
                     Case "REMOTE"
                         commanders(k).SetConnectionParams(3, connectiondeskey, connectiondesiv, connectionaeskey, connectionaesiv)
-                        commanders(k).Connect(servers(k).wanaddress2, servers(k).wanport, String.Empty)
+                        commanders(k).Connect(servers(k).wanaddress, servers(k).wanport, String.Empty)
 
                 End Select
 
@@ -315,7 +315,7 @@ Partial Public Class fObserver
                 commanders(servercontext).Connect(servers(servercontext).lanaddress, SERVERPORT, String.Empty)
             Case "REMOTE"
                 commanders(servercontext).SetConnectionParams(3, connectiondeskey, connectiondesiv, connectionaeskey, connectionaesiv)
-                commanders(servercontext).Connect(servers(servercontext).wanaddress2, servers(servercontext).wanport, String.Empty)
+                commanders(servercontext).Connect(servers(servercontext).wanaddress, servers(servercontext).wanport, String.Empty)
         End Select
     End Sub
 
@@ -360,11 +360,11 @@ Partial Public Class fObserver
 
             ' Status 0 reports a loaded dataset and -1 a refused one, both for the same
             ' servercontext.
-            serverconnectedhandler2(0, servercontext)
+            serverconnectedinvoked(0, servercontext)
 
         Else
 
-            serverconnectedhandler2(-1, servercontext)
+            serverconnectedinvoked(-1, servercontext)
 
         End If
 

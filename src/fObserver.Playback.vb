@@ -169,13 +169,13 @@ Partial Public Class fObserver
     End Sub
 
     ''' <summary>
-    ''' Replies with a session id below mainsessionid2 are dropped, so stale results never reach the
+    ''' Replies with a session id below eventssessionid are dropped, so stale results never reach the
     ''' list. Element 0 of the split data is not an event; elements 1 to UBound are. The fields used
     ''' are 2 for the type id, 3 for the UTC file-time stamp and 4 for the text. Items are appended
     ''' to the list.
     ''' </summary>
     Private Sub handlemedialoadeventsm(ByVal servercontext As Int16, ByVal deviceid As Int16, ByVal firststamp As Int64, ByVal laststamp As Int64, ByVal sessionid As Int64, ByVal eventdata As String)
-        If sessionid < mainsessionid2 Then
+        If sessionid < eventssessionid Then
             Exit Sub
         End If
         Label12.Text = String.Empty
@@ -607,9 +607,9 @@ Partial Public Class fObserver
         Dim userdatarow() As cMAdministratorDataSet.USERGROUPRow
         useraccess = CType(madministratordataset.USERS.Select("id=" + cMConvert.ToString(globaluserid) + " AND internalid=" + cMConvert.ToString(globaluserinternalid)), cMAdministratorDataSet.USERSRow())
         If UBound(useraccess) = -1 Then
-            globalpermission2 = StrDup(DEFAULTUSERPERMISSIONS.Length, "0")
-            globalptzpriority2 = 1
-            globalrecordlimit2 = 0
+            globalpermission = StrDup(DEFAULTUSERPERMISSIONS.Length, "0")
+            globalptzpriority = 1
+            globalrecordlimit = 0
             Exit Sub
         End If
         If useraccess(0).dynamicgroupids <> "EMPTY" Then
@@ -618,15 +618,15 @@ Partial Public Class fObserver
             usergroupid = useraccess(0).groupid
         End If
         If usergroupid = 0 Then
-            globalpermission2 = useraccess(0).rights
-            globalptzpriority2 = useraccess(0).mptzpriority
-            globalrecordlimit2 = useraccess(0).recordlimit
+            globalpermission = useraccess(0).rights
+            globalptzpriority = useraccess(0).mptzpriority
+            globalrecordlimit = useraccess(0).recordlimit
         Else
             userdatarow = CType(madministratordataset.USERGROUP.Select("id=" + cMConvert.ToString(usergroupid)), cMAdministratorDataSet.USERGROUPRow())
             If UBound(userdatarow) > -1 Then
-                globalpermission2 = userdatarow(0).rights
-                globalptzpriority2 = userdatarow(0).mptzpriority
-                globalrecordlimit2 = userdatarow(0).recordlimit
+                globalpermission = userdatarow(0).rights
+                globalptzpriority = userdatarow(0).mptzpriority
+                globalrecordlimit = userdatarow(0).recordlimit
             End If
         End If
     End Sub

@@ -149,13 +149,13 @@ Partial Public Class fObserver
 
     Private Sub attachdelegates()
         ' Runs first in Load, so the handlers exist before the net manager is opened.
-        mainconnectedeventhandler = New mMain.Status1EventHandler(AddressOf mainconnectedhandler2)
-        maindisconnectedeventhandler = New mMain.Status2EventHandler(AddressOf maindisconnectedhandler2)
-        maincommandeventhandler = New mMain.CommandEventHandler(AddressOf maincommandhandler2)
+        mainconnectedeventhandler = New mMain.ConnectStatusEventHandler(AddressOf mainconnectedinvoked)
+        maindisconnectedeventhandler = New mMain.DisconnectedEventHandler(AddressOf maindisconnectedinvoked)
+        maincommandeventhandler = New mMain.CommandEventHandler(AddressOf maincommandinvoked)
 
-        serverconnectedeventhandler = New mMain.Status1EventHandler(AddressOf serverconnectedhandler2)
-        serverdisconnectedeventhandler = New mMain.Status2EventHandler(AddressOf serverdisconnectedhandler2)
-        servercommandeventhandler = New mMain.CommandEventHandler(AddressOf servercommandhandler2)
+        serverconnectedeventhandler = New mMain.ConnectStatusEventHandler(AddressOf serverconnectedinvoked)
+        serverdisconnectedeventhandler = New mMain.DisconnectedEventHandler(AddressOf serverdisconnectedinvoked)
+        servercommandeventhandler = New mMain.CommandEventHandler(AddressOf servercommandinvoked)
     End Sub
     Private Sub attachnetmanager()
 

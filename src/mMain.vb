@@ -3,9 +3,9 @@ Imports System.Runtime.InteropServices
 <CLSCompliant(False)> _
 Public Module mMain
 
-    Public Delegate Sub Status1EventHandler(ByVal result As Integer, ByVal servercontext As Short)
+    Public Delegate Sub ConnectStatusEventHandler(ByVal result As Integer, ByVal servercontext As Short)
 
-    Public Delegate Sub Status2EventHandler(ByVal clientcontext As Short, ByVal servercontext As Short)
+    Public Delegate Sub DisconnectedEventHandler(ByVal clientcontext As Short, ByVal servercontext As Short)
 
     Public Enum CameraPermissions
         LIVEVIDEO
@@ -32,7 +32,7 @@ Public Module mMain
         Public id As Short
         Public name As String
         Public lanaddress As String
-        Public wanaddress2 As String
+        Public wanaddress As String
         Public wanport As Integer
         Public profile As String
         Public online As Boolean
@@ -126,9 +126,9 @@ Public Module mMain
     Public globaluserinternalid As Integer
     Public globalgroup As String
     Public globaledition As String
-    Public globalpermission2 As String
-    Public globalptzpriority2 As Integer
-    Public globalrecordlimit2 As Integer
+    Public globalpermission As String
+    Public globalptzpriority As Integer
+    Public globalrecordlimit As Integer
     Public globalversiontype As String
     Public globalhttpport As Integer
     Public globalsessionid As Long
@@ -157,8 +157,8 @@ Public Module mMain
     Public connectionaeskey() As Byte = New Byte() {1, 2, 3, 4, 5, 6, 7, 8, 9, 10, 11, 12, 13, 14, 15, 16}
     Public connectionaesiv() As Byte = New Byte() {16, 15, 14, 13, 12, 11, 10, 9, 8, 7, 6, 5, 4, 3, 2, 1}
 
-    Public mainsessionid1 As Long
-    Public mainsessionid2 As Long
+    Public overviewsessionid As Long
+    Public eventssessionid As Long
     Public speedtable(,) As Integer
 
     Public Delegate Sub SyncMethodInvoker(ByVal synccontext As Long)
@@ -477,7 +477,7 @@ Public Module mMain
     End Sub
 
     Private Function getcamerapermissioncore(ByVal permission As CameraPermissions) As Boolean
-        Dim permissionslength As Integer = globalpermission2.Length
+        Dim permissionslength As Integer = globalpermission.Length
         Dim permissionindex As Integer
         Dim permissionresult As Boolean
         Select Case permission
@@ -522,7 +522,7 @@ Public Module mMain
                 permissionindex = 23
         End Select
         If permissionindex < permissionslength Then
-            Return cMConvert.ToInteger(globalpermission2.Substring(permissionindex, 1)) = 1
+            Return cMConvert.ToInteger(globalpermission.Substring(permissionindex, 1)) = 1
         Else
             Return permissionresult
         End If
@@ -638,7 +638,7 @@ Public Module mMain
             restrictions = CType(clusterinfo(CShort(servercontext + 1)).dataset.RESTRICTIONS.Select(searchstring, ""), cMServerDataSet.RESTRICTIONSRow())
         End If
         If UBound(restrictions) = -1 Then
-            Return globalptzpriority2
+            Return globalptzpriority
         Else
             searchstring = searchstring & " AND deviceid=" & cMConvert.ToString(deviceid)
             If Not cluster Then
@@ -668,7 +668,7 @@ Public Module mMain
         End If
         restrictions = CType(servers(servercontext).serverdataset.RESTRICTIONS.Select(searchstring, ""), cMServerDataSet.RESTRICTIONSRow())
         If UBound(restrictions) = -1 Then
-            Return globalrecordlimit2
+            Return globalrecordlimit
         Else
             searchstring = searchstring & " AND deviceid=" & cMConvert.ToString(deviceid)
             restrictions = CType(servers(servercontext).serverdataset.RESTRICTIONS.Select(searchstring, ""), cMServerDataSet.RESTRICTIONSRow())

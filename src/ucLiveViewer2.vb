@@ -371,7 +371,7 @@ Public Class ucLiveViewer2
                 mediareceiver = mNetManager.CreateTCPReceiver(localendpoint, remoteendpoint)
             ' REMOTE uses the WAN address and the configured WAN port on both ends.
             Case "REMOTE"
-                localip = servers(servercontext).wanaddress2
+                localip = servers(servercontext).wanaddress
                 localendpoint = New System.Net.IPEndPoint(IPAddress.Any, servers(servercontext).wanport)
                 remoteendpoint = New System.Net.IPEndPoint(IPAddress.Parse(localip), servers(servercontext).wanport)
                 mediareceiver = mNetManager.CreateTCPReceiver(localendpoint, remoteendpoint)

@@ -116,8 +116,8 @@ Public Class RulesTests
         Using host As New cHost
             host.Call("selectlanguage", 0)
             mMain.servers(0) = New cServer With {.hasdataonce = True}
-            mMain.globalpermission2 = "11111101110011111001111"
-            mMain.mainsessionid1 = 5
+            mMain.globalpermission = "11111101110011111001111"
+            mMain.overviewsessionid = 5
             Dim rows As New List(Of String) From {"50"}
             For day As Integer = 1 To 50
                 Dim hours() As String = Enumerable.Repeat("0", 24).ToArray
