@@ -201,7 +201,6 @@ Partial Public Class fObserver
   End Sub
 
   Private Sub UcImageButton1_MouseDown(ByVal sender As System.Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles UcImageButton1.MouseDown
-    Dim value As Integer
     ' Tag is set by setupzoombuttons: 0 means digital zoom and 1 means PTZ zoom. PTZ zoom starts
     ' on press and is stopped by the zero sent on release. Digital zoom has no release step.
     Dim context As Integer = CType(CType(sender, ucImageButton).Tag, Integer)
@@ -210,41 +209,32 @@ Partial Public Class fObserver
       Me.UcLiveViewer21.ExternalDigitalZoom(True)
     Else
       ' PTZ Zoom
-      value = 10
-      ptzzoomhandler(value, 3)
+      ptzzoomhandler(10, 3)
     End If
   End Sub
 
   Private Sub UcImageButton1_MouseUp(ByVal sender As System.Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles UcImageButton1.MouseUp
-    Dim context As Integer
-    Dim value As Integer
-    context = CType(CType(sender, ucImageButton).Tag, Integer)
+    Dim context As Integer = CType(CType(sender, ucImageButton).Tag, Integer)
     If context = 1 Then
-      value = 0
-      ptzzoomhandler(value, 3)
+      ptzzoomhandler(0, 3)
     End If
   End Sub
 
   Private Sub UcImageButton2_MouseDown(ByVal sender As System.Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles UcImageButton2.MouseDown
-    Dim value As Integer
     Dim context As Integer = CType(CType(sender, ucImageButton).Tag, Integer)
     If context = 0 Then
       ' Digital Zoom
       Me.UcLiveViewer21.ExternalDigitalZoom(False)
     Else
       ' PTZ Zoom
-      value = -10
-      ptzzoomhandler(value, 3)
+      ptzzoomhandler(-10, 3)
     End If
   End Sub
 
   Private Sub UcImageButton2_MouseUp(ByVal sender As System.Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles UcImageButton2.MouseUp
-    Dim context As Integer
-    Dim value As Integer
-    context = CType(CType(sender, ucImageButton).Tag, Integer)
+    Dim context As Integer = CType(CType(sender, ucImageButton).Tag, Integer)
     If context = 1 Then
-      value = 0
-      ptzzoomhandler(value, 3)
+      ptzzoomhandler(0, 3)
     End If
   End Sub
 
@@ -374,7 +364,7 @@ Partial Public Class fObserver
     Dim deviceid As Short
     Dim arguments(7) As String
     Dim internalservercontext As Short
-    Dim internalpanvalue, internaltiltvalue, internalzoomcommand As Integer
+    Dim internalpanvalue, internaltiltvalue, commandpriority As Integer
 
     ' Commands are sent only once the viewer's MediaStatus has reached 2.
     If Me.UcLiveViewer21.MediaStatus < 2 Then Return
@@ -411,9 +401,9 @@ Partial Public Class fObserver
 
     ' 0 when both axes are at rest, -1 while moving; this is passed as SendCommand's fourth
     ' argument.
-    internalzoomcommand = IIf(internalpanvalue = 0 And internaltiltvalue = 0, 0, -1)
+    commandpriority = IIf(internalpanvalue = 0 And internaltiltvalue = 0, 0, -1)
 
-    mMain.commanders(internalservercontext).SendCommand(arguments, 0, True, internalzoomcommand, False)
+    mMain.commanders(internalservercontext).SendCommand(arguments, 0, True, commandpriority, False)
   End Sub
 
   ' Please also make sure that ptzzoomhandler and UcLiveViewer21_PTZZoom handle the same cases
@@ -422,7 +412,7 @@ Partial Public Class fObserver
     Dim arguments(6) As String
     Dim internalzoomvalue As Integer
     Dim internalservercontext As Short
-    Dim internalzoomcommand As Integer
+    Dim commandpriority As Integer
 
     If Me.UcLiveViewer21.MediaStatus < 2 Then Return
 
@@ -441,9 +431,9 @@ Partial Public Class fObserver
     arguments(6) = cMConvert.ToString(activeptzpriority)
 
     ' 0 when zooming stops, -1 while zooming; the same rule as pan/tilt.
-    internalzoomcommand = IIf(zoomvalue = 0, 0, -1)
+    commandpriority = IIf(zoomvalue = 0, 0, -1)
 
-    mMain.commanders(internalservercontext).SendCommand(arguments, 0, True, internalzoomcommand, False)
+    mMain.commanders(internalservercontext).SendCommand(arguments, 0, True, commandpriority, False)
   End Sub
 
   Private Sub ComboBox1_SelectedIndexChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles ComboBox1.SelectedIndexChanged
@@ -562,12 +552,11 @@ Partial Public Class fObserver
     Dim data() As Byte
     Dim filestream As System.IO.FileStream
     Dim timestamp As Long
-    Dim framenumber As Integer
+    Dim size As Integer
     Dim filename As String
 
-    ' Snapshot fills timestamp and framenumber. framenumber is then used as the number of bytes to
-    ' write.
-    data = viewer.Snapshot(timestamp, framenumber)
+    ' Snapshot fills timestamp and the number of bytes to write.
+    data = viewer.Snapshot(timestamp, size)
     If data Is Nothing Then
       MsgBox(GetText("messagenosnapshot"), MsgBoxStyle.Critical, "NORTEVIO")
       Return
@@ -594,7 +583,7 @@ Partial Public Class fObserver
 
     ' A failed write still reaches Close and is reported as an error.
     Try
-      filestream.Write(data, 0, framenumber)
+      filestream.Write(data, 0, size)
     Catch ex As Exception
       errorflag = True
     End Try
@@ -614,15 +603,14 @@ errorpoint:
   End Sub
 
   Private Function getsnapshotfilename(ByVal timestamp As Long) As String
-    Dim date1 As System.DateTime
+    Dim localtime As System.DateTime
     Dim filename As String
     Dim duplicatecounter As Integer
 
     ' The timestamp is a UTC file time. Names use local time in the form YYMMDD_hhmmss.
-    date1 = System.DateTime.FromFileTimeUtc(timestamp)
-    date1 = date1.ToLocalTime
+    localtime = System.DateTime.FromFileTimeUtc(timestamp).ToLocalTime
 
-    filename = cMConvert.ToString(date1.Year).Substring(2) & cMConvert.ToString(date1.Month).PadLeft(2, "0"c) & cMConvert.ToString(date1.Day).PadLeft(2, "0"c) & "_" & cMConvert.ToString(date1.Hour).PadLeft(2, "0"c) & cMConvert.ToString(date1.Minute).PadLeft(2, "0"c) & cMConvert.ToString(date1.Second).PadLeft(2, "0"c)
+    filename = cMConvert.ToString(localtime.Year).Substring(2) & cMConvert.ToString(localtime.Month).PadLeft(2, "0"c) & cMConvert.ToString(localtime.Day).PadLeft(2, "0"c) & "_" & cMConvert.ToString(localtime.Hour).PadLeft(2, "0"c) & cMConvert.ToString(localtime.Minute).PadLeft(2, "0"c) & cMConvert.ToString(localtime.Second).PadLeft(2, "0"c)
 
     ' On a name clash, a suffix is added starting at _2 (then _3, and so on) until the name is
     ' free.
@@ -770,15 +758,13 @@ errorpoint:
     Dim year As Integer
     Dim month As Integer
     Dim day As Integer
-    Dim date1 As System.DateTime
 
     ' statday packs the year above bit 16, the month in bits 8 to 15 and the day in bits 0 to 7.
     year = statday >> 16
     month = (statday And &HFF00) >> 8
     day = statday And &HFF
 
-    date1 = New System.DateTime(year, month, day)
-    Return date1
+    Return New System.DateTime(year, month, day)
   End Function
 
   Private Sub displaydayview()

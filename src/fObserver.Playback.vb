@@ -67,20 +67,18 @@ Partial Public Class fObserver
     ''' ticks after recordfirststamp, which maps to recordfirstdate.
     ''' </summary>
     Private Sub syncclockhandler(ByVal timestamp As Int64)
-        Dim datetime1 As Date
-        Dim datetime2 As Date
+        Dim localtime As Date
         If recordtimesinutc Then
-            datetime2 = Date.FromFileTimeUtc(timestamp)
-            datetime1 = datetime2.ToLocalTime
+            localtime = Date.FromFileTimeUtc(timestamp).ToLocalTime
         Else
-            datetime1 = recordfirstdate.AddTicks(timestamp - recordfirststamp)
+            localtime = recordfirstdate.AddTicks(timestamp - recordfirststamp)
         End If
         ' Rounds to the nearest second for display, so 14:03:27.600 shows as 14:03:28. Only hours,
         ' minutes and seconds are printed, so the leftover milliseconds never show.
-        If datetime1.Millisecond >= 500 Then
-            datetime1 = datetime1.AddSeconds(1.0#)
+        If localtime.Millisecond >= 500 Then
+            localtime = localtime.AddSeconds(1.0#)
         End If
-        Label13.Text = cMConvert.ToString(datetime1.Hour) + ":" + cMConvert.ToString(datetime1.Minute).PadLeft(2, "0"c) + ":" + cMConvert.ToString(datetime1.Second).PadLeft(2, "0"c)
+        Label13.Text = cMConvert.ToString(localtime.Hour) + ":" + cMConvert.ToString(localtime.Minute).PadLeft(2, "0"c) + ":" + cMConvert.ToString(localtime.Second).PadLeft(2, "0"c)
     End Sub
 
     ''' <summary>

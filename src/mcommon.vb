@@ -45,29 +45,29 @@ Public Module mCommon
     ''' (device-1)*256 + source, so 260,033,029 gives server 1001, device 2, source 5.
     ''' </summary>
     Public Sub ParseDeviceEventSource(ByVal eventsourceid As Int32, ByRef serverid As Int16, ByRef deviceid As Int16, ByRef devicesourceid As DeviceSource)
-        Dim tempid1 As Int32
-        Dim temp1serverid As Int32
-        Dim temp2deviceid As Int32
-        Dim temp3devicesourceid As Int32
+        Dim sourceinserver As Int32
+        Dim serverindex As Int32
+        Dim deviceindex As Int32
+        Dim sourceindex As Int32
         If eventsourceid < 260000000 Then
             ' Int floors the quotient of the floating-point division, giving the zero-based server
             ' block.
-            temp1serverid = CInt(Int(eventsourceid / (256 * MAXSERVERS1)))
-            tempid1 = eventsourceid - (temp1serverid * MAXSERVERS1 * 256)
-            temp2deviceid = Int((tempid1) / 256)
-            temp3devicesourceid = tempid1 - (temp2deviceid * 256)
-            serverid = CShort(temp1serverid + 1)
-            deviceid = CShort(temp2deviceid + 1)
-            devicesourceid = CType(temp3devicesourceid, DeviceSource)
+            serverindex = CInt(Int(eventsourceid / (256 * MAXSERVERS1)))
+            sourceinserver = eventsourceid - (serverindex * MAXSERVERS1 * 256)
+            deviceindex = Int((sourceinserver) / 256)
+            sourceindex = sourceinserver - (deviceindex * 256)
+            serverid = CShort(serverindex + 1)
+            deviceid = CShort(deviceindex + 1)
+            devicesourceid = CType(sourceindex, DeviceSource)
         Else
             eventsourceid = eventsourceid - 260000000
-            temp1serverid = CInt(Int(eventsourceid / (256 * MAXDEVICESPERSERVERREALB)))
-            tempid1 = eventsourceid - (temp1serverid * MAXDEVICESPERSERVERREALB * 256)
-            temp2deviceid = Int((tempid1) / 256)
-            temp3devicesourceid = tempid1 - (temp2deviceid * 256)
-            serverid = CShort(temp1serverid + 1000)
-            deviceid = CShort(temp2deviceid + 1)
-            devicesourceid = CType(temp3devicesourceid, DeviceSource)
+            serverindex = CInt(Int(eventsourceid / (256 * MAXDEVICESPERSERVERREALB)))
+            sourceinserver = eventsourceid - (serverindex * MAXDEVICESPERSERVERREALB * 256)
+            deviceindex = Int((sourceinserver) / 256)
+            sourceindex = sourceinserver - (deviceindex * 256)
+            serverid = CShort(serverindex + 1000)
+            deviceid = CShort(deviceindex + 1)
+            devicesourceid = CType(sourceindex, DeviceSource)
         End If
     End Sub
 
@@ -76,10 +76,10 @@ Public Module mCommon
     ''' gives object 123, element 45.
     ''' </summary>
     Public Sub ParseExternalEventSource(ByVal eventsourceid As Int32, ByRef objectid As Int32, ByRef elementid As Int32)
-        Dim tempid As Int32
-        tempid = eventsourceid - EXTERNALEVENTOFFSET
-        objectid = CInt(Int(tempid / 100))
-        elementid = tempid - (objectid * 100)
+        Dim externalid As Int32
+        externalid = eventsourceid - EXTERNALEVENTOFFSET
+        objectid = CInt(Int(externalid / 100))
+        elementid = externalid - (objectid * 100)
     End Sub
 
     ''' <summary>
@@ -88,12 +88,12 @@ Public Module mCommon
     ''' server 2, time 1.
     ''' </summary>
     Public Sub ParseTimeEventSource(ByVal eventsourceid As Int32, ByRef serverid As Int16, ByRef timeid As Int32)
-        Dim tempid1 As Int32
-        Dim tempid2 As Int32
-        tempid1 = eventsourceid - TIMEEVENTOFFSET
-        tempid2 = CInt(Int((tempid1 - 1) / MAXTIMESOURCESPERSERVER))
-        serverid = CShort(tempid2 + 1)
-        timeid = tempid1 - (tempid2 * MAXTIMESOURCESPERSERVER)
+        Dim timesourceid As Int32
+        Dim serverindex As Int32
+        timesourceid = eventsourceid - TIMEEVENTOFFSET
+        serverindex = CInt(Int((timesourceid - 1) / MAXTIMESOURCESPERSERVER))
+        serverid = CShort(serverindex + 1)
+        timeid = timesourceid - (serverindex * MAXTIMESOURCESPERSERVER)
     End Sub
 
 #End Region

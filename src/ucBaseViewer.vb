@@ -148,7 +148,6 @@ Public Class ucBaseViewer
         sampletype = BitConverter.ToUInt16(sampledata, 0)
         mediaSubType = sampledata(2)
         offset = BitConverter.ToInt32(sampledata, 14)
-        Dim buffersurface As Control
         Dim bufferdata() As Byte
         Dim buffersize As Integer
         Select Case sampletype
@@ -178,7 +177,6 @@ Public Class ucBaseViewer
         If mediaSubType = VideoSubTypeEnum.MJPEG Then
             'transferisce il sample mjpeg alla surface
             IcImageSurface1.RenderMJPEGSample(bufferdata, buffersize, sizex, sizey, rectx, recty)
-            buffersurface = IcImageSurface1
         End If
 
         ' Frames that report no size leave the layout alone.

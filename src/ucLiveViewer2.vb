@@ -78,7 +78,7 @@ Public Class ucLiveViewer2
         SetVideoStyle(VideoStyles.VIDEODIGITALZOOMING, Not active)
     End Sub
 
-    Public Function IsPTZActive2() As Boolean
+    Public Function IsPTZActive() As Boolean
         Return ptzactive
     End Function
 
@@ -354,26 +354,26 @@ Public Class ucLiveViewer2
 
     Private Sub openmediacore()
 
-        Dim localip As String
+        Dim serverip As String
 
         Dim profile As String = servers(servercontext).profile
         ' Previews never use the LOCAL profile. LOCAL and DEFAULT both go to the LAN address on
-        ' fixed port 8502.
+        ' the fixed SERVERPORT.
         If stream > 2 Then
             If profile = "LOCAL" Then profile = "DEFAULT"
         End If
 
         Select Case profile
             Case "LOCAL", "DEFAULT"
-                localip = servers(servercontext).lanaddress
+                serverip = servers(servercontext).lanaddress
                 localendpoint = New System.Net.IPEndPoint(IPAddress.Any, SERVERPORT)
-                remoteendpoint = New System.Net.IPEndPoint(IPAddress.Parse(localip), SERVERPORT)
+                remoteendpoint = New System.Net.IPEndPoint(IPAddress.Parse(serverip), SERVERPORT)
                 mediareceiver = mNetManager.CreateTCPReceiver(localendpoint, remoteendpoint)
             ' REMOTE uses the WAN address and the configured WAN port on both ends.
             Case "REMOTE"
-                localip = servers(servercontext).wanaddress
+                serverip = servers(servercontext).wanaddress
                 localendpoint = New System.Net.IPEndPoint(IPAddress.Any, servers(servercontext).wanport)
-                remoteendpoint = New System.Net.IPEndPoint(IPAddress.Parse(localip), servers(servercontext).wanport)
+                remoteendpoint = New System.Net.IPEndPoint(IPAddress.Parse(serverip), servers(servercontext).wanport)
                 mediareceiver = mNetManager.CreateTCPReceiver(localendpoint, remoteendpoint)
         End Select
 
