@@ -64,10 +64,10 @@ Public Class cSample
         Dim mediasubtype As Short
         Dim mediatype As MediaTypeEnum
 
-        Dim temp As Byte
+        Dim marker As Byte
 
         ' conversion process from raw byte array into the relevent properties of the sample object
-        temp = header(0)
+        marker = header(0)
         deviceid = BitConverter.ToInt16(header, 4)
         absolutetimestamp = BitConverter.ToInt64(header, 6)
         size = BitConverter.ToInt32(header, 14)
@@ -81,7 +81,7 @@ Public Class cSample
         ' 4. Data size is out of bounds
         ' 5. Absolute timestamp or relative timestamp are out of bounds
 
-        If temp <> &HCC Then Return Nothing
+        If marker <> &HCC Then Return Nothing
 
         If header(1) = &HCC Then
             isencrypted = False

@@ -110,19 +110,19 @@ Public Class cWavePlayer
 
         If waveout = IntPtr.Zero Then Return
 
-        ' Header: bytes 0-1 marker, byte 2 subtype, byte 3 media type, bytes 14-17 timestamp, and
+        ' Header: bytes 0-1 marker, byte 2 subtype, byte 3 media type, bytes 14-17 plain size, and
         ' audio from byte 28 to the end of the array.
         Dim mediatype As MediaTypeEnum = CType(sampledata(3), MediaTypeEnum)
 
         If mediatype < MediaTypeEnum.Audio Then Return
 
-        Dim scsequence As UShort = ToUInt16(sampledata, 0)
+        Dim marker As UShort = ToUInt16(sampledata, 0)
         Dim audiosubtype As AudioSubTypeEnum = CType(sampledata(2), AudioSubTypeEnum)
-        Dim timestamp As Integer = ToInt32(sampledata, 14)
+        Dim plainsize As Integer = ToInt32(sampledata, 14)
 
         Dim encrypted As Boolean
 
-        Select Case scsequence
+        Select Case marker
             Case &HCCCC
                 encrypted = False
             Case &HCDCC
@@ -131,7 +131,6 @@ Public Class cWavePlayer
                 Return
         End Select
 
-        Dim decryptsampledata As Byte()
         Dim audiodata As Byte()
         Dim pcmdata As Byte()
 
@@ -140,11 +139,9 @@ Public Class cWavePlayer
         Else
             If decryptor Is Nothing Then Return
 
-            decryptsampledata = decryptor.DecryptSampleData(sampledata, samplesize, timestamp)
+            audiodata = decryptor.DecryptSampleData(sampledata, samplesize, plainsize)
 
-            If decryptsampledata Is Nothing Then Return
-
-            audiodata = decryptsampledata
+            If audiodata Is Nothing Then Return
         End If
 
         Select Case audiosubtype

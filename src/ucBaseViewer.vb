@@ -136,18 +136,18 @@ Public Class ucBaseViewer
 
         If sampledata Is Nothing Then Return
         If samplesize = 0 Then Return
-        ' The header is 18 bytes: type at bytes 0-1, subtype at byte 2, offset as Int32 at bytes
+        ' The header is 18 bytes: type at bytes 0-1, subtype at byte 2, plain size as Int32 at bytes
         ' 14-17. A size beyond the array length is refused before any read.
         If samplesize < 18 OrElse samplesize > sampledata.Length Then Return
         Dim encrypted As Boolean
         Dim mediaSubType As VideoSubTypeEnum
         Dim sizex, sizey, rectx, recty As Integer
         Dim sampletype As UInt16
-        Dim offset As Integer
+        Dim plainsize As Integer
         'renderizza il sample video mjpeg
         sampletype = BitConverter.ToUInt16(sampledata, 0)
         mediaSubType = sampledata(2)
-        offset = BitConverter.ToInt32(sampledata, 14)
+        plainsize = BitConverter.ToInt32(sampledata, 14)
         Dim bufferdata() As Byte
         Dim buffersize As Integer
         Select Case sampletype
@@ -161,14 +161,14 @@ Public Class ucBaseViewer
 
         If encrypted Then
             If decryptor Is Nothing Then Return
-            If offset < 0 Then Return
-            Dim unencrypted() As Byte = decryptor.DecryptSampleData(sampledata, samplesize, offset)
+            If plainsize < 0 Then Return
+            Dim unencrypted() As Byte = decryptor.DecryptSampleData(sampledata, samplesize, plainsize)
             If unencrypted Is Nothing Then Return
-            If offset > unencrypted.Length Then Return
+            If plainsize > unencrypted.Length Then Return
             bufferdata = unencrypted
-            ' For encrypted samples the header offset is the length of usable decrypted data, so
-            ' it replaces samplesize.
-            buffersize = offset
+            ' For encrypted samples the header's plain size is the length of usable decrypted
+            ' data, so it replaces samplesize.
+            buffersize = plainsize
         Else
             bufferdata = sampledata
             buffersize = samplesize
