@@ -372,8 +372,8 @@ Partial Public Class fObserver
 
     Private Sub refreshdevices()
         Dim devices As cMServerDataSet.DEVICESRow()
-        Dim what As String
-        Dim i, j, nodewhat As Integer
+        Dim nodetext As String
+        Dim i, j, selectedtag As Integer
         Dim devicekey As Integer
         Dim deviceid As Short
         Dim servercontext As Short
@@ -389,9 +389,9 @@ Partial Public Class fObserver
         Next
 
         If TreeView1.SelectedNode IsNot Nothing Then
-            nodewhat = CInt(TreeView1.SelectedNode.Tag)
+            selectedtag = CInt(TreeView1.SelectedNode.Tag)
         Else
-            nodewhat = -1
+            selectedtag = -1
         End If
 
         ' Nodes are about to be rebuilt, so the pending device is cleared. It is set again only
@@ -404,12 +404,12 @@ Partial Public Class fObserver
         For i = 0 To UBound(serverids)
             servercontext = CShort(serverids(i) - 1)
 
-            what = cMConvert.ToString(serverids(i)) + " - " + servers(servercontext).name
-            TreeView1.Nodes.Add(what)
+            nodetext = cMConvert.ToString(serverids(i)) + " - " + servers(servercontext).name
+            TreeView1.Nodes.Add(nodetext)
             ' Index i matches the node just added because the collection was cleared and is filled
             ' in order.
             TreeView1.Nodes(i).Tag = CInt(serverids(i))
-            If serverids(i) = nodewhat Then
+            If serverids(i) = selectedtag Then
                 TreeView1.SelectedNode = TreeView1.Nodes(i)
             End If
 
@@ -425,13 +425,13 @@ Partial Public Class fObserver
 
             For j = 0 To UBound(devices)
                 deviceid = CShort(devices(j).id)
-                what = cMConvert.ToString(deviceid) + " - " + devices(j).name
+                nodetext = cMConvert.ToString(deviceid) + " - " + devices(j).name
                 ' Same encoding that treeviewselectcore decodes: server 3, device 7 gives 3007.
                 devicekey = serverids(i) * 1000 + deviceid
 
-                TreeView1.Nodes(i).Nodes.Add(what)
+                TreeView1.Nodes(i).Nodes.Add(nodetext)
                 TreeView1.Nodes(i).Nodes(j).Tag = devicekey
-                If devicekey = nodewhat Then
+                If devicekey = selectedtag Then
                     TreeView1.SelectedNode = TreeView1.Nodes(i).Nodes(j)
                 End If
             Next
@@ -466,14 +466,14 @@ Partial Public Class fObserver
             Return
         End If
 
-        Dim what As Integer
+        Dim nodetag As Integer
         Dim device As cMServerDataSet.DEVICESRow()
 
-        what = CInt(TreeView1.SelectedNode.Tag)
+        nodetag = CInt(TreeView1.SelectedNode.Tag)
 
         ' Server nodes carry the bare server id as their tag, so any tag up to 1000 is treated as
         ' a server node and clears the pending device.
-        If what <= 1000 Then
+        If nodetag <= 1000 Then
             prepareservercontext = -1
             preparedeviceid = 0
             prepareoffset = 0
@@ -483,8 +483,8 @@ Partial Public Class fObserver
         ' Node tags encode server id times 1000 plus device id, so tag 2015 gives servercontext 1
         ' (server id 2) and device id 15. Int floors the quotient, and device ids must stay below
         ' 1000 for this to round-trip.
-        Dim servercontext As Short = CShort(Int(what / 1000) - 1)
-        Dim deviceid As Short = CShort(what - (servercontext + 1) * 1000)
+        Dim servercontext As Short = CShort(Int(nodetag / 1000) - 1)
+        Dim deviceid As Short = CShort(nodetag - (servercontext + 1) * 1000)
         prepareservercontext = servercontext
         preparedeviceid = deviceid
 
@@ -576,11 +576,11 @@ Partial Public Class fObserver
         recorddeviceid = 0
     End Sub
 
-    Private Sub selectcontents(ByVal what As Integer, Optional ByVal data As Integer = 0)
+    Private Sub selectcontents(ByVal contents As Integer, Optional ByVal data As Integer = 0)
 
         ' Selecting the current view again does nothing, so a live stream is not reopened for a
         ' new device until another view has been shown.
-        If actualcontents = what Then Return
+        If actualcontents = contents Then Return
 
         ' The old view is closed before the panels switch. For recorded video the replay is closed
         ' before the video.
@@ -598,21 +598,21 @@ Partial Public Class fObserver
                 Call closerecordedvideo()
         End Select
 
-        panellist.Visible = what = 0
-        panelvideolive.Visible = what = 1
-        panelsetup.Visible = what = 2
-        panelrecord.Visible = what = 3
-        panelvideorecord.Visible = what = 4
+        panellist.Visible = contents = 0
+        panelvideolive.Visible = contents = 1
+        panelsetup.Visible = contents = 2
+        panelrecord.Visible = contents = 3
+        panelvideorecord.Visible = contents = 4
 
-        menuitemlist.Checked = what = 0
-        menuitemlive.Checked = what = 1
-        menuitemsetup.Checked = what = 2
+        menuitemlist.Checked = contents = 0
+        menuitemlive.Checked = contents = 1
+        menuitemsetup.Checked = contents = 2
         ' The record menu stays checked for both the overview and playback. Full screen is offered
         ' only for live and playback.
-        menuitemrecord.Checked = what = 3 Or what = 4
-        menuitemfull.Enabled = what = 1 Or what = 4
+        menuitemrecord.Checked = contents = 3 Or contents = 4
+        menuitemfull.Enabled = contents = 1 Or contents = 4
 
-        Select Case what
+        Select Case contents
             Case 0
                 'do nothing
             Case 1
@@ -630,7 +630,7 @@ Partial Public Class fObserver
                 Call openreplay()
         End Select
 
-        actualcontents = what
+        actualcontents = contents
     End Sub
 
     Private Sub menuitemlist_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles menuitemlist.Click
@@ -686,9 +686,9 @@ Partial Public Class fObserver
         Next
 
         'deletable
-        Dim schedules As cMServerDataSet.STREAMSRow() = CType(servers(servercontext).serverdataset.STREAMS.Select("deviceid=" + cMConvert.ToString(deviceid)), cMServerDataSet.STREAMSRow())
-        For i = 0 To UBound(schedules)
-            servers(servercontext).serverdataset.STREAMS.RemoveSTREAMSRow(schedules(i))
+        Dim streams As cMServerDataSet.STREAMSRow() = CType(servers(servercontext).serverdataset.STREAMS.Select("deviceid=" + cMConvert.ToString(deviceid)), cMServerDataSet.STREAMSRow())
+        For i = 0 To UBound(streams)
+            servers(servercontext).serverdataset.STREAMS.RemoveSTREAMSRow(streams(i))
         Next
 
         Dim deletabledevice As cMServerDataSet.DEVICESRow() = CType(servers(servercontext).serverdataset.DEVICES.Select("id=" + cMConvert.ToString(deviceid)), cMServerDataSet.DEVICESRow())
@@ -701,15 +701,14 @@ Partial Public Class fObserver
                                               ByVal primaryframerate As Integer, ByVal secondaryframerate As Integer, ByVal compression As Integer, ByVal profile As String, ByVal bitrate As Integer, ByVal maxbitrate As Integer, _
                                               ByVal bitratepriority As Integer, ByVal rotation As Integer, ByVal customstream As Integer, ByVal virtual As Integer, ByVal token As String)
 
-        ' Only stream 1 of the listed devices changes. Integer.MinValue marks a field as
-        ' unchanged.
+        ' Only stream 1 of the listed devices changes. NANUMERIC marks a field as unchanged.
         Dim selecteds As cMServerDataSet.STREAMSRow() = CType(servers(servercontext).serverdataset.STREAMS.Select("deviceid IN (" + deviceids + ") AND streamid=1"), cMServerDataSet.STREAMSRow())
 
         Dim i As Integer
 
         For i = 0 To UBound(selecteds)
             With selecteds(i)
-                If Not mediatypeid = Integer.MinValue Then
+                If Not mediatypeid = NANUMERIC Then
                     .mediatypeid = mediatypeid
                 End If
                 .AcceptChanges()
@@ -729,7 +728,7 @@ Partial Public Class fObserver
         'presets
         Dim i, j As Integer
 
-        ' A ptz of 0 drops the presets of these devices. Integer.MinValue leaves them in place.
+        ' A ptz of 0 drops the presets of these devices. NANUMERIC leaves them in place.
         If ptz = 0 Then
             presets = CType(servers(servercontext).serverdataset.PRESETS.Select("deviceid IN (" + deviceids + ")"), cMServerDataSet.PRESETSRow())
             For i = 0 To UBound(presets)
@@ -742,18 +741,18 @@ Partial Public Class fObserver
         devices = CType(servers(servercontext).serverdataset.DEVICES.Select("id IN (" + deviceids + ")"), cMServerDataSet.DEVICESRow())
         For j = 0 To UBound(devices)
             With devices(j)
-                ' "##NA" leaves the name unchanged. The tree is rebuilt only when a name actually
+                ' NASTRING leaves the name unchanged. The tree is rebuilt only when a name actually
                 ' differs.
-                If Not devicename = "##NA" Then
+                If Not devicename = NASTRING Then
                     If Not .name = devicename Then refreshneeded = True
                     .name = devicename
                 End If
-                If Not ptz = Integer.MinValue Then .ptz = CShort(ptz)
-                If Not audiomode = Integer.MinValue Then .audiomode = CShort(audiomode)
-                If Not audiodeviceid = Integer.MinValue Then .audiodeviceid = audiodeviceid
+                If Not ptz = NANUMERIC Then .ptz = CShort(ptz)
+                If Not audiomode = NANUMERIC Then .audiomode = CShort(audiomode)
+                If Not audiodeviceid = NANUMERIC Then .audiodeviceid = audiodeviceid
 
                 ' The offset must fit in a Short or CShort throws an OverflowException.
-                If Not recordoffset = Integer.MinValue Then .recordoffset = CShort(recordoffset)
+                If Not recordoffset = NANUMERIC Then .recordoffset = CShort(recordoffset)
                 .AcceptChanges()
             End With
         Next
@@ -764,26 +763,26 @@ Partial Public Class fObserver
 
     Private Sub handleptzconfigsetpreset(ByVal servercontext As Short, ByVal deviceid As Short, ByVal presetid As Short, ByVal presettype As Short, ByVal presetname As String, ByVal userid As Integer, ByVal userinternalid As Integer)
         Dim serverdeviceid As String = cMConvert.ToString(deviceid)
-        Dim tmpPresetRow As cMServerDataSet.PRESETSRow() = CType(servers(servercontext).serverdataset.PRESETS.Select("deviceid=" + serverdeviceid + " AND id=" + cMConvert.ToString(presetid)), cMServerDataSet.PRESETSRow())
+        Dim presetrows As cMServerDataSet.PRESETSRow() = CType(servers(servercontext).serverdataset.PRESETS.Select("deviceid=" + serverdeviceid + " AND id=" + cMConvert.ToString(presetid)), cMServerDataSet.PRESETSRow())
 
         ' An empty name deletes the preset if it exists. Otherwise the preset is added or updated
         ' by device id and preset id.
         If Not presetname = String.Empty Then
-            If UBound(tmpPresetRow) = -1 Then
-                Dim oPresetRow As cMServerDataSet.PRESETSRow
-                oPresetRow = servers(servercontext).serverdataset.PRESETS.NewPRESETSRow
-                oPresetRow.deviceid = deviceid
-                oPresetRow.id = presetid
-                oPresetRow.type = presettype
-                oPresetRow.name = presetname
-                servers(servercontext).serverdataset.PRESETS.AddPRESETSRow(oPresetRow)
+            If UBound(presetrows) = -1 Then
+                Dim newpreset As cMServerDataSet.PRESETSRow
+                newpreset = servers(servercontext).serverdataset.PRESETS.NewPRESETSRow
+                newpreset.deviceid = deviceid
+                newpreset.id = presetid
+                newpreset.type = presettype
+                newpreset.name = presetname
+                servers(servercontext).serverdataset.PRESETS.AddPRESETSRow(newpreset)
             Else
-                tmpPresetRow(0).type = presettype
-                tmpPresetRow(0).name = presetname
-                tmpPresetRow(0).AcceptChanges()
+                presetrows(0).type = presettype
+                presetrows(0).name = presetname
+                presetrows(0).AcceptChanges()
             End If
-        ElseIf UBound(tmpPresetRow) > -1 Then
-            servers(servercontext).serverdataset.PRESETS.RemovePRESETSRow(tmpPresetRow(0))
+        ElseIf UBound(presetrows) > -1 Then
+            servers(servercontext).serverdataset.PRESETS.RemovePRESETSRow(presetrows(0))
         End If
 
         ' The presets list of an open PTZ view follows the change.
