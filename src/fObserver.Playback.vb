@@ -27,7 +27,7 @@ Partial Public Class fObserver
     ''' 0 means no audio is attached, 1 is audioreceiver, 2 is UcLiveViewer21 and 3 is
     ''' UcLiveViewer22. resetaudio decides what to close from this value.
     ''' </summary>
-    Private audiomodeex As Int32
+    Private audiosource As Int32
     Private audiorefuseflag As Boolean
     ''' <summary>
     ''' Serves as a lock around audiorefuseflag and the player: WaitOne takes it and Set gives it
@@ -169,7 +169,7 @@ Partial Public Class fObserver
     ''' <summary>
     ''' Replies with a session id below eventssessionid are dropped, so stale results never reach the
     ''' list. Element 0 of the split data is not an event; elements 1 to UBound are. The fields used
-    ''' are 2 for the type id, 3 for the UTC file-time stamp and 4 for the text. Items are appended
+    ''' are 2 for the event source id, 3 for the UTC file-time stamp and 4 for the text. Items are appended
     ''' to the list.
     ''' </summary>
     Private Sub handlemedialoadeventsm(ByVal servercontext As Int16, ByVal deviceid As Int16, ByVal firststamp As Int64, ByVal laststamp As Int64, ByVal sessionid As Int64, ByVal eventdata As String)
@@ -182,18 +182,18 @@ Partial Public Class fObserver
         eventcount = UBound(eventlines)
         Dim i As Int32
         Dim eventfields() As String
-        Dim eventtypeid As Int32
+        Dim eventsourceid As Int32
         Dim eventstamp As Int64
         Dim eventdate As Date
         Dim eventtext As String
         For i = 0 To eventcount - 1
             eventfields = ASplit(0, eventlines(i + 1))
-            eventtypeid = cMConvert.ToInteger(eventfields(2))
+            eventsourceid = cMConvert.ToInteger(eventfields(2))
             eventstamp = cMConvert.ToLong(eventfields(3))
             ' Only the displayed time is rounded. eventtimestamps keeps the unrounded stamp.
             eventdate = Date.FromFileTimeUtc(eventstamp).ToLocalTime
             roundsecond(eventdate)
-            eventtext = Format(eventdate, "H:mm:ss") + " " + GetText1(eventtypeid) + " " + GetText2(eventtypeid) + " " + eventfields(4)
+            eventtext = Format(eventdate, "H:mm:ss") + " " + GetEventSourceText(eventsourceid) + " " + GetEventDeviceSourceText(eventsourceid) + " " + eventfields(4)
             ListBox1.Items.Add(eventtext)
             eventtimestamps.Add(cMConvert.ToLong(eventfields(3)))
         Next i
@@ -254,16 +254,16 @@ Partial Public Class fObserver
         audiorefuse(False)
         camerarows = servers(servercontext).serverdataset.DEVICES.Select("id=" + cMConvert.ToString(deviceid))
         streamrows = servers(servercontext).serverdataset.STREAMS.Select("deviceid=" + cMConvert.ToString(deviceid) + " AND streamid=1")
-        ' Without a device row, attachedaudio and audiomodeex stay unchanged.
+        ' Without a device row, attachedaudio and audiosource stay unchanged.
         If UBound(camerarows) = -1 Then
             Exit Sub
         End If
-        playerrecord = CBool(camerarows(0).audiomode > 0)
-        hasaudio = CBool((camerarows(0).audiodeviceid > 0) And (Not playerrecord))
+        playerrecord = camerarows(0).audiomode > 0
+        hasaudio = (camerarows(0).audiodeviceid > 0) And (Not playerrecord)
         If live Then
             If hasaudio Then
                 audioreceiver.OpenMedia(servercontext, -1, deviceid)
-                audiomodeex = 1
+                audiosource = 1
             Else
                 ' With media type 1 on stream 1 (or no stream 1 row), audio comes only from
                 ' audioreceiver and only when playerrecord is set. Otherwise it is taken from the
@@ -271,16 +271,16 @@ Partial Public Class fObserver
                 If UBound(streamrows) = -1 OrElse streamrows(0).mediatypeid = 1 Then
                     If playerrecord Then
                         audioreceiver.OpenMedia(servercontext, -1, deviceid)
-                        audiomodeex = 1
+                        audiosource = 1
                     End If
                 Else
                     UcLiveViewer21.PlayAudio()
-                    audiomodeex = 2
+                    audiosource = 2
                 End If
             End If
         Else
             UcLiveViewer22.PlayAudio()
-            audiomodeex = 3
+            audiosource = 3
         End If
         ' Set whenever a device row exists, even if no branch above opened a source.
         attachedaudio = True
@@ -290,20 +290,20 @@ Partial Public Class fObserver
     ''' Modes 2 and 3 mute both viewers, whichever one played. Only mode 3 also flushes the player.
     ''' </summary>
     Private Sub resetaudio()
-        If audiomodeex = 0 Then
+        If audiosource = 0 Then
             Exit Sub
         End If
-        Select Case audiomodeex
+        Select Case audiosource
             Case 1
                 audioreceiver.CloseMedia()
             Case 2, 3
                 UcLiveViewer21.MuteAudio()
                 UcLiveViewer22.MuteAudio()
         End Select
-        If audiomodeex = 3 Then
+        If audiosource = 3 Then
             audioplayer.Reset()
         End If
-        audiomodeex = 0
+        audiosource = 0
         attachedaudio = False
     End Sub
 
@@ -428,7 +428,7 @@ Partial Public Class fObserver
     ''' </summary>
     Private Sub refreshcontext(ByVal viewer As ucLiveViewer2, ByVal servercontext As Int16, ByVal deviceid As Int16)
         Dim contextreset As DEVICECONTEXT
-        Dim live As Boolean = CBool(actualcontents = 4)
+        Dim recorded As Boolean = (actualcontents = 4)
         ' STOP IF NO CONNECTION
         If viewer.MediaStatus < 1 Then
             resetaudio()
@@ -436,9 +436,9 @@ Partial Public Class fObserver
             Exit Sub
         End If
         ' CHECK PERMISSIONS
-        Dim rightsaudio As Boolean = Not CBool(attachedaudio = (live Or GetCameraPermission(False, servercontext, deviceid, CameraPermissions.LIVEAUDIO)))
-        Dim rightsptz As Boolean = Not CBool(attachedptz = GetCameraPermission(False, servercontext, deviceid, CameraPermissions.PTZBASE))
-        Dim rightsoutputs As Boolean = Not CBool(attachedoutputs = GetCameraPermission(False, servercontext, deviceid, CameraPermissions.OUTPUTS))
+        Dim rightsaudio As Boolean = Not (attachedaudio = (recorded Or GetCameraPermission(False, servercontext, deviceid, CameraPermissions.LIVEAUDIO)))
+        Dim rightsptz As Boolean = Not (attachedptz = GetCameraPermission(False, servercontext, deviceid, CameraPermissions.PTZBASE))
+        Dim rightsoutputs As Boolean = Not (attachedoutputs = GetCameraPermission(False, servercontext, deviceid, CameraPermissions.OUTPUTS))
         ' Always false, so TALK is never reset here.
         Dim rightstalk As Boolean = False
         ' SETUP RESET BITS
@@ -452,8 +452,8 @@ Partial Public Class fObserver
         ' RESET DEVICE CONTEXT
         resetdevicecontext(contextreset)
         ' OPEN DEVICE CONTEXT
-        If rightsaudio AndAlso (live Or GetCameraPermission(False, servercontext, deviceid, CameraPermissions.LIVEAUDIO)) Then tryopenaudio((Not live), servercontext, deviceid)
-        If Not live Then
+        If rightsaudio AndAlso (recorded Or GetCameraPermission(False, servercontext, deviceid, CameraPermissions.LIVEAUDIO)) Then tryopenaudio((Not recorded), servercontext, deviceid)
+        If Not recorded Then
             setuplivedevicecontext(contextreset)
         End If
         ' IN LIVE REMEMBER PTZ LEVEL

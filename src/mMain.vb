@@ -402,7 +402,7 @@ Public Module mMain
         End Select
     End Function
 
-    Public Function GetText1(ByVal eventsourceid As Integer) As String
+    Public Function GetEventSourceText(ByVal eventsourceid As Integer) As String
         If IsEventSourceDevice(eventsourceid) Then
             Dim servercontext, deviceid As Short
             Dim devicesourceid As DeviceSource
@@ -421,7 +421,7 @@ Public Module mMain
         Return String.Empty
     End Function
 
-    Public Function GetText2(ByVal eventsourceid As Integer) As String
+    Public Function GetEventDeviceSourceText(ByVal eventsourceid As Integer) As String
         If IsEventSourceDevice(eventsourceid) Then
             Dim servercontext, deviceid As Short
             Dim devicesourceid As DeviceSource

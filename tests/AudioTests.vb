@@ -23,7 +23,7 @@ Public Class AudioTests
             Assert.True(cHost.Pump(Function() cHost.PcmLength() - start > 4000))
             Assert.True(cHost.Played(start).Max() > 5000)
             host.Call("selectcontents", 0, 0)
-            Assert.Equal(0, host.Member("audiomodeex"))
+            Assert.Equal(0, host.Member("audiosource"))
         End Using
     End Sub
 
@@ -33,7 +33,7 @@ Public Class AudioTests
             Dim streams As cMServerDataSet.STREAMSDataTable = mMain.servers(0).serverdataset.STREAMS
             streams.RemoveSTREAMSRow(CType(streams.Select("deviceid=1")(0), cMServerDataSet.STREAMSRow))
             host.OpenLive(1001)
-            Assert.Equal(0, host.Member("audiomodeex"))
+            Assert.Equal(0, host.Member("audiosource"))
         End Using
     End Sub
 

@@ -108,7 +108,7 @@ Public Class RulesTests
         Assert.Equal("Onvif 3", mMain.GetDeviceSourceText(-1, 0, DeviceSource.ONVIF3))
         Assert.Equal("External event", mMain.GetDeviceSourceText(-1, 0, DeviceSource.EXTERNALPRIMITIVE))
         ' Server 2, device 3, source 1.
-        Assert.Equal("S2 D3", mMain.GetText1(256 * 999 + 2 * 256 + 1))
+        Assert.Equal("S2 D3", mMain.GetEventSourceText(256 * 999 + 2 * 256 + 1))
     End Sub
 
     <Fact>
