@@ -478,34 +478,34 @@ Partial Public Class fObserver
     Private Sub handleuserremovegroup(ByVal groupid As Int32)
         Dim refreshdevicepool As Boolean
         ' Looked up before the group row is deleted below.
-        Dim selectgroup As cMAdministratorDataSet.USERGROUPRow = GetMyGroupRow()
-        If Not selectgroup Is Nothing Then
-            If selectgroup.id = groupid Then
+        Dim mygroup As cMAdministratorDataSet.USERGROUPRow = GetMyGroupRow()
+        If Not mygroup Is Nothing Then
+            If mygroup.id = groupid Then
                 refreshdevicepool = True
             End If
         End If
-        Dim useraccess() As cMAdministratorDataSet.USERSRow
-        Dim userdatarows() As cMAdministratorDataSet.USERGROUPRow
+        Dim users() As cMAdministratorDataSet.USERSRow
+        Dim grouprows() As cMAdministratorDataSet.USERGROUPRow
         Dim i As Int32
         ' Remove from group
-        useraccess = CType(madministratordataset.USERS.Select("dynamicgroupids LIKE '*" + cMConvert.ToString(groupid) + "*'"), cMAdministratorDataSet.USERSRow())
-        For i = 0 To UBound(useraccess)
-            useraccess(i).dynamicgroupids = AReplace(useraccess(i).dynamicgroupids, cMConvert.ToString(groupid), "0", False, False)
+        users = CType(madministratordataset.USERS.Select("dynamicgroupids LIKE '*" + cMConvert.ToString(groupid) + "*'"), cMAdministratorDataSet.USERSRow())
+        For i = 0 To UBound(users)
+            users(i).dynamicgroupids = AReplace(users(i).dynamicgroupids, cMConvert.ToString(groupid), "0", False, False)
             ' AcceptChanges marks the local edit unchanged, so these rows never show as pending
             ' changes.
-            useraccess(i).AcceptChanges()
+            users(i).AcceptChanges()
         Next i
         ' Remove Static Group
-        useraccess = CType(madministratordataset.USERS.Select("groupid=" + cMConvert.ToString(groupid)), cMAdministratorDataSet.USERSRow())
-        For i = 0 To UBound(useraccess)
+        users = CType(madministratordataset.USERS.Select("groupid=" + cMConvert.ToString(groupid)), cMAdministratorDataSet.USERSRow())
+        For i = 0 To UBound(users)
             ' Group id 0 means no static group, so refreshbasicpermissions falls back to the
             ' user's own rights.
-            useraccess(i).groupid = 0
-            useraccess(i).AcceptChanges()
+            users(i).groupid = 0
+            users(i).AcceptChanges()
         Next i
         ' Delete From Memory
-        userdatarows = CType(madministratordataset.USERGROUP.Select("id=" + cMConvert.ToString(groupid)), cMAdministratorDataSet.USERGROUPRow())
-        If UBound(userdatarows) > -1 Then madministratordataset.USERGROUP.RemoveUSERGROUPRow(userdatarows(0))
+        grouprows = CType(madministratordataset.USERGROUP.Select("id=" + cMConvert.ToString(groupid)), cMAdministratorDataSet.USERGROUPRow())
+        If UBound(grouprows) > -1 Then madministratordataset.USERGROUP.RemoveUSERGROUPRow(grouprows(0))
         ' Refresh the viewer if necessary at once.
         If refreshdevicepool Then
             refreshbasicpermissions()
@@ -515,35 +515,35 @@ Partial Public Class fObserver
     End Sub
 
     Private Sub handleuserrightsgroup(ByVal groupid As Int32, ByVal groupinternalid As Int32, ByVal permission As String, ByVal ptzpriority As Int32, ByVal recordlimit As Int32)
-        Dim useraccess() As cMAdministratorDataSet.USERSRow
-        Dim userdatarows() As cMAdministratorDataSet.USERGROUPRow
+        Dim users() As cMAdministratorDataSet.USERSRow
+        Dim grouprows() As cMAdministratorDataSet.USERGROUPRow
         Dim i As Int32
         Dim usergroupid As Int32
         ' Write into users
-        useraccess = CType(madministratordataset.USERS.Select("groupid=" + cMConvert.ToString(groupid)), cMAdministratorDataSet.USERSRow())
-        For i = 0 To UBound(useraccess)
-            useraccess(i).rights = permission
-            useraccess(i).mptzpriority = ptzpriority
-            useraccess(i).recordlimit = recordlimit
-            useraccess(i).AcceptChanges()
+        users = CType(madministratordataset.USERS.Select("groupid=" + cMConvert.ToString(groupid)), cMAdministratorDataSet.USERSRow())
+        For i = 0 To UBound(users)
+            users(i).rights = permission
+            users(i).mptzpriority = ptzpriority
+            users(i).recordlimit = recordlimit
+            users(i).AcceptChanges()
         Next i
         ' Write into group
-        userdatarows = CType(madministratordataset.USERGROUP.Select("id=" + cMConvert.ToString(groupid)), cMAdministratorDataSet.USERGROUPRow())
-        If UBound(userdatarows) > -1 Then
-            userdatarows(0).rights = permission
-            userdatarows(0).mptzpriority = ptzpriority
-            userdatarows(0).recordlimit = recordlimit
-            userdatarows(0).AcceptChanges()
+        grouprows = CType(madministratordataset.USERGROUP.Select("id=" + cMConvert.ToString(groupid)), cMAdministratorDataSet.USERGROUPRow())
+        If UBound(grouprows) > -1 Then
+            grouprows(0).rights = permission
+            grouprows(0).mptzpriority = ptzpriority
+            grouprows(0).recordlimit = recordlimit
+            grouprows(0).AcceptChanges()
         End If
         ' Write into globals if necessary
-        useraccess = CType(madministratordataset.USERS.Select("id=" + cMConvert.ToString(globaluserid)), cMAdministratorDataSet.USERSRow())
-        If UBound(useraccess) > -1 Then
+        users = CType(madministratordataset.USERS.Select("id=" + cMConvert.ToString(globaluserid)), cMAdministratorDataSet.USERSRow())
+        If UBound(users) > -1 Then
             ' The literal "EMPTY" means no dynamic groups. In that case the static group decides
             ' whether this change concerns the current user.
-            If useraccess(0).dynamicgroupids <> "EMPTY" Then
+            If users(0).dynamicgroupids <> "EMPTY" Then
                 usergroupid = globaldynamicgroupid
             Else
-                usergroupid = useraccess(0).groupid
+                usergroupid = users(0).groupid
             End If
             If usergroupid = groupid Then
                 refreshbasicpermissions()
@@ -558,24 +558,24 @@ Partial Public Class fObserver
     ''' groups and the group row is found.
     ''' </summary>
     Private Sub handleuserupdategroup(ByVal userid As Int32, ByVal userinternalid As Int32, ByVal staticgroupid As Int32, ByVal dynamicgroupids As String, ByVal dynamicgroupschedule As String)
-        Dim useraccess() As cMAdministratorDataSet.USERSRow
-        Dim userdatarows() As cMAdministratorDataSet.USERGROUPRow = Nothing
+        Dim users() As cMAdministratorDataSet.USERSRow
+        Dim grouprows() As cMAdministratorDataSet.USERGROUPRow = Nothing
         Dim resolved As Boolean
         ' Resolve Static Permissions
         If (staticgroupid > 0) And (dynamicgroupids = "EMPTY") Then
-            userdatarows = CType(madministratordataset.USERGROUP.Select("id=" + cMConvert.ToString(staticgroupid)), cMAdministratorDataSet.USERGROUPRow())
-            If UBound(userdatarows) > -1 Then resolved = True
+            grouprows = CType(madministratordataset.USERGROUP.Select("id=" + cMConvert.ToString(staticgroupid)), cMAdministratorDataSet.USERGROUPRow())
+            If UBound(grouprows) > -1 Then resolved = True
         End If
-        useraccess = CType(madministratordataset.USERS.Select("id=" + cMConvert.ToString(userid)), cMAdministratorDataSet.USERSRow())
-        If UBound(useraccess) > -1 Then
+        users = CType(madministratordataset.USERS.Select("id=" + cMConvert.ToString(userid)), cMAdministratorDataSet.USERSRow())
+        If UBound(users) > -1 Then
             If resolved Then
-                useraccess(0).rights = userdatarows(0).rights
-                useraccess(0).mptzpriority = userdatarows(0).mptzpriority
+                users(0).rights = grouprows(0).rights
+                users(0).mptzpriority = grouprows(0).mptzpriority
             End If
-            useraccess(0).groupid = staticgroupid
-            useraccess(0).dynamicgroupids = dynamicgroupids
-            useraccess(0).dynamicgroupschedule = dynamicgroupschedule
-            useraccess(0).AcceptChanges()
+            users(0).groupid = staticgroupid
+            users(0).dynamicgroupids = dynamicgroupids
+            users(0).dynamicgroupschedule = dynamicgroupschedule
+            users(0).AcceptChanges()
         End If
         ' Both id and internalid must match before the session is refreshed.
         If (globaluserid = userid) And (globaluserinternalid = userinternalid) Then
@@ -601,30 +601,30 @@ Partial Public Class fObserver
     ''' </summary>
     Private Sub refreshbasicpermissions()
         Dim usergroupid As Int32
-        Dim useraccess() As cMAdministratorDataSet.USERSRow
-        Dim userdatarow() As cMAdministratorDataSet.USERGROUPRow
-        useraccess = CType(madministratordataset.USERS.Select("id=" + cMConvert.ToString(globaluserid) + " AND internalid=" + cMConvert.ToString(globaluserinternalid)), cMAdministratorDataSet.USERSRow())
-        If UBound(useraccess) = -1 Then
+        Dim users() As cMAdministratorDataSet.USERSRow
+        Dim grouprows() As cMAdministratorDataSet.USERGROUPRow
+        users = CType(madministratordataset.USERS.Select("id=" + cMConvert.ToString(globaluserid) + " AND internalid=" + cMConvert.ToString(globaluserinternalid)), cMAdministratorDataSet.USERSRow())
+        If UBound(users) = -1 Then
             globalpermission = StrDup(DEFAULTUSERPERMISSIONS.Length, "0")
             globalptzpriority = 1
             globalrecordlimit = 0
             Exit Sub
         End If
-        If useraccess(0).dynamicgroupids <> "EMPTY" Then
+        If users(0).dynamicgroupids <> "EMPTY" Then
             usergroupid = globaldynamicgroupid
         Else
-            usergroupid = useraccess(0).groupid
+            usergroupid = users(0).groupid
         End If
         If usergroupid = 0 Then
-            globalpermission = useraccess(0).rights
-            globalptzpriority = useraccess(0).mptzpriority
-            globalrecordlimit = useraccess(0).recordlimit
+            globalpermission = users(0).rights
+            globalptzpriority = users(0).mptzpriority
+            globalrecordlimit = users(0).recordlimit
         Else
-            userdatarow = CType(madministratordataset.USERGROUP.Select("id=" + cMConvert.ToString(usergroupid)), cMAdministratorDataSet.USERGROUPRow())
-            If UBound(userdatarow) > -1 Then
-                globalpermission = userdatarow(0).rights
-                globalptzpriority = userdatarow(0).mptzpriority
-                globalrecordlimit = userdatarow(0).recordlimit
+            grouprows = CType(madministratordataset.USERGROUP.Select("id=" + cMConvert.ToString(usergroupid)), cMAdministratorDataSet.USERGROUPRow())
+            If UBound(grouprows) > -1 Then
+                globalpermission = grouprows(0).rights
+                globalptzpriority = grouprows(0).mptzpriority
+                globalrecordlimit = grouprows(0).recordlimit
             End If
         End If
     End Sub
@@ -646,29 +646,29 @@ Partial Public Class fObserver
     ''' leaves the address whole.
     ''' </summary>
     Private Function getnetworkport(ByVal baseaddress As String, ByRef cleanaddress As String) As Int32
-        Dim lastlocation As Int32
-        Dim locationtag2 As Int32
+        Dim colonlocation As Int32
+        Dim bracketlocation As Int32
         Dim locationhaveport As Boolean
         Dim locationportstring As String
         Dim locationportvalue As Int32
         cleanaddress = baseaddress
-        lastlocation = baseaddress.LastIndexOf(":"c)
-        locationtag2 = baseaddress.LastIndexOf("]"c)
-        If lastlocation > -1 Then
-            If locationtag2 = -1 Then
+        colonlocation = baseaddress.LastIndexOf(":"c)
+        bracketlocation = baseaddress.LastIndexOf("]"c)
+        If colonlocation > -1 Then
+            If bracketlocation = -1 Then
                 locationhaveport = True
             Else
-                locationhaveport = lastlocation > locationtag2
+                locationhaveport = colonlocation > bracketlocation
             End If
         Else
             locationhaveport = False
         End If
         If Not locationhaveport Then Return 0
-        locationportstring = baseaddress.Substring(lastlocation + 1)
+        locationportstring = baseaddress.Substring(colonlocation + 1)
         locationportvalue = 0
         If ParseValue(locationportstring, locationportvalue) Then
             If locationportvalue <= 65535 Then
-                cleanaddress = baseaddress.Substring(0, lastlocation)
+                cleanaddress = baseaddress.Substring(0, colonlocation)
             Else
                 locationportvalue = Nothing
             End If
