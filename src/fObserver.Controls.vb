@@ -699,7 +699,7 @@ errorpoint:
     Dim parts() As String
     Dim index As Integer
     Dim count As Integer
-    Dim restricted As Boolean
+    Dim permitted As Boolean
     Dim activerestrictions As Dictionary(Of Short, Object)
 
     ' Each overview request raises overviewsessionid. Any reply carrying a lower session id is out of
@@ -718,8 +718,8 @@ errorpoint:
       deviceid = cMConvert.ToShort(parts(1))
       ' An empty restriction dictionary means no device is excluded. Otherwise only devices listed
       ' in the dictionary are kept.
-      restricted = ((activerestrictions.Count = 0) Or (activerestrictions.ContainsKey(deviceid)))
-      If restricted Then
+      permitted = ((activerestrictions.Count = 0) Or (activerestrictions.ContainsKey(deviceid)))
+      If permitted Then
         recordstatistics(count) = New cRecstatRow
         recordstatistics(count).day = cMConvert.ToInteger(parts(0))
         recordstatistics(count).deviceid = cMConvert.ToShort(parts(1))
@@ -742,11 +742,11 @@ errorpoint:
     ' Only the last 42 entries are kept by dropping the first count - 42. With 50 rows, entries 8
     ' to 49 remain.
     If count > 42 Then
-      Dim tmp As cRecstatRow() = recordstatistics
+      Dim loaded As cRecstatRow() = recordstatistics
       Dim offset As Integer = count - 42
       ReDim recordstatistics(41)
       For i As Integer = 0 To 41
-        recordstatistics(i) = tmp(i + offset)
+        recordstatistics(i) = loaded(i + offset)
       Next
       count = 42
     End If
