@@ -146,9 +146,9 @@ Public Class cWavePlayer
 
         Select Case audiosubtype
             Case AudioSubTypeEnum.G711_64, AudioSubTypeEnum.SG711_64
-                pcmdata = G711MuLawdecoder.Decode(audiodata, 28, -1)
+                pcmdata = G711MuLawdecoder.Decode(audiodata, cSample.HEADERSIZE, -1)
             Case AudioSubTypeEnum.SG711A_64
-                pcmdata = G711ALawdecoder.Decode(audiodata, 28, -1)
+                pcmdata = G711ALawdecoder.Decode(audiodata, cSample.HEADERSIZE, -1)
             Case Else
                 Return
         End Select

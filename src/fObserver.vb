@@ -105,9 +105,9 @@ Partial Public Class fObserver
 
         attachaudio()
 
-        Dim v1 As Version
-        v1 = Reflection.Assembly.GetExecutingAssembly.GetName.Version
-        globalactualclientversion = cMConvert.ToString(v1.Major) + "." + cMConvert.ToString(v1.Minor) + "." + cMConvert.ToString(v1.Build)
+        Dim clientversion As Version
+        clientversion = Reflection.Assembly.GetExecutingAssembly.GetName.Version
+        globalactualclientversion = cMConvert.ToString(clientversion.Major) + "." + cMConvert.ToString(clientversion.Minor) + "." + cMConvert.ToString(clientversion.Build)
         globalcompatibleversion = "3.9.5"
         ' Appends to the label's existing caption. Each Load adds the version once more.
         Label15.Text += " " + globalactualclientversion
@@ -172,11 +172,11 @@ Partial Public Class fObserver
         ' Centres two 50-pixel pictures with a 20-pixel gap. A width of 240 gives (240 - 120) / 2
         ' = 60, so the second picture sits at 130. "/" yields a Double that is rounded to even on
         ' assignment, so 241 also gives 60.
-        Dim w As Integer = (panelwelcome.Width - 50 - 20 - 50) / 2
+        Dim pictureleft As Integer = (panelwelcome.Width - 50 - 20 - 50) / 2
 
-        PictureBox2.Location = New Point(w, PictureBox2.Top)
+        PictureBox2.Location = New Point(pictureleft, PictureBox2.Top)
         PictureBox2.Size = New Size(50, 26)
-        PictureBox3.Location = New Point(w + 50 + 20, PictureBox2.Top)
+        PictureBox3.Location = New Point(pictureleft + 50 + 20, PictureBox2.Top)
         PictureBox3.Size = New Size(50, 26)
 
     End Sub

@@ -32,12 +32,12 @@ End Function
 Public Sub RenderMJPEGSample(ByVal sampledata() As Byte, ByVal samplesize As Integer, ByRef widthpx As Integer, ByRef heightpx As Integer, ByRef widthmm As Integer, ByRef heightmm As Integer)
    ' Samples carry a 28-byte header; shorter or inconsistent ones are ignored and the ByRef sizes
    ' are left unchanged.
-   If sampledata Is Nothing OrElse samplesize < 28 OrElse samplesize > sampledata.Length Then
+   If sampledata Is Nothing OrElse samplesize < cSample.HEADERSIZE OrElse samplesize > sampledata.Length Then
       Return
    End If
 
    Dim codedsize As Integer
-   codedsize = samplesize - 28
+   codedsize = samplesize - cSample.HEADERSIZE
 
    Dim codedtime As Long
    ' The frame time sits in header bytes 6 to 13.
@@ -45,7 +45,7 @@ Public Sub RenderMJPEGSample(ByVal sampledata() As Byte, ByVal samplesize As Int
 
    ' A 28-byte sample gives an empty payload array.
    Dim coded(codedsize - 1) As Byte
-   Buffer.BlockCopy(sampledata, 28, coded, 0, codedsize)
+   Buffer.BlockCopy(sampledata, cSample.HEADERSIZE, coded, 0, codedsize)
 
    coreviewer.Process(coded, codedsize, codedtime, widthpx, heightpx, widthmm, heightmm)
 End Sub
@@ -56,10 +56,10 @@ Public Sub SetVideoSource(ByVal x As Integer, ByVal y As Integer, ByVal width As
 End Sub
 
 Protected Overrides Sub OnPaint(ByVal e As PaintEventArgs)
-   Dim itemextent As Integer
-   itemextent = coreviewer.RepaintVideo
+   Dim drawresult As Integer
+   drawresult = coreviewer.RepaintVideo
    ' Negative means no video was drawn, so the clip area is cleared to BackColor.
-   If itemextent < 0 Then
+   If drawresult < 0 Then
       Dim brush As SolidBrush = New SolidBrush(BackColor)
       e.Graphics.FillRectangle(brush, e.ClipRectangle)
       brush.Dispose
