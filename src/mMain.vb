@@ -684,12 +684,12 @@ Public Module mMain
         Dim searchstring As String
         Dim globalrights As Boolean
         Dim rights, result As String
-        Dim shortservercontext As Short = CShort(servercontext + 1)
+        Dim serverid As Short = CShort(servercontext + 1)
         If servers(servercontext) Is Nothing Then
             Return "0"
         End If
         If cluster Then
-            If Not clusterinfo.ContainsKey(shortservercontext) Then
+            If Not clusterinfo.ContainsKey(serverid) Then
                 Return "0"
             End If
         Else
@@ -707,7 +707,7 @@ Public Module mMain
         If Not cluster Then
             takenrestrictions = CType(servers(servercontext).serverdataset.RESTRICTIONS.Select(searchstring, "deviceid"), cMServerDataSet.RESTRICTIONSRow())
         Else
-            takenrestrictions = CType(clusterinfo(shortservercontext).dataset.RESTRICTIONS.Select(searchstring, "deviceid"), cMServerDataSet.RESTRICTIONSRow())
+            takenrestrictions = CType(clusterinfo(serverid).dataset.RESTRICTIONS.Select(searchstring, "deviceid"), cMServerDataSet.RESTRICTIONSRow())
         End If
         If UBound(takenrestrictions) = -1 Then
             'no camera-related restrictions, all are granted or denied based on globalpermission
@@ -747,13 +747,13 @@ Public Module mMain
         Dim globalrights As Boolean
         Dim rights As String
         Dim result As New Dictionary(Of Short, Object)
-        Dim shortservercontext As Short = CShort(servercontext + 1)
+        Dim serverid As Short = CShort(servercontext + 1)
         If servers(servercontext) Is Nothing Then
             result.Add(0, Nothing)
             Return result
         End If
         If cluster Then
-            If Not clusterinfo.ContainsKey(shortservercontext) Then
+            If Not clusterinfo.ContainsKey(serverid) Then
                 result.Add(0, Nothing)
                 Return result
             End If
@@ -773,7 +773,7 @@ Public Module mMain
         If Not cluster Then
             takenrestrictions = CType(servers(servercontext).serverdataset.RESTRICTIONS.Select(searchstring, "deviceid"), cMServerDataSet.RESTRICTIONSRow())
         Else
-            takenrestrictions = CType(clusterinfo(shortservercontext).dataset.RESTRICTIONS.Select(searchstring, "deviceid"), cMServerDataSet.RESTRICTIONSRow())
+            takenrestrictions = CType(clusterinfo(serverid).dataset.RESTRICTIONS.Select(searchstring, "deviceid"), cMServerDataSet.RESTRICTIONSRow())
         End If
         If UBound(takenrestrictions) = -1 Then
             'no camera-related restrictions, all are granted or denied based on globalpermission
