@@ -133,15 +133,15 @@ Public Function Pause() As Boolean
    Return True
 End Function
 
-Public Function AbsoluteRange(ByVal firststamp As Long, ByVal laststamp As Long, ByVal stimestamp As Long, ByVal synchronize As Boolean, ByVal timesinutc As Boolean) As Boolean
+Public Function AbsoluteRange(ByVal firststamp As Long, ByVal laststamp As Long, ByVal starttimestamp As Long, ByVal synchronize As Boolean, ByVal timesinutc As Boolean) As Boolean
    ' True means it was playing, so the caller can resume.
-   Dim pauseflag As Boolean = Pause
+   Dim wasplaying As Boolean = Pause
 
    replayhandle.WaitOne
 
    replayfirststamp = firststamp
    replaylaststamp = laststamp
-   replaytimestamp = stimestamp
+   replaytimestamp = starttimestamp
    replaytimesinutc = timesinutc
 
    If synchronize Then
@@ -155,17 +155,17 @@ Public Function AbsoluteRange(ByVal firststamp As Long, ByVal laststamp As Long,
 
    replayhandle.Set
 
-   Return pauseflag
+   Return wasplaying
 End Function
 
 Public Function RelativeSeek(ByVal timespan As TimeSpan, ByVal direction As Integer ) As Boolean
-   Dim pauseflag As Boolean = Pause
+   Dim wasplaying As Boolean = Pause
 
    replayhandle.WaitOne
 
    If replaytimestamp = 0 Then
       replayhandle.Set
-      Return pauseflag
+      Return wasplaying
    End If
 
    Dim timestamp As Long
@@ -174,7 +174,7 @@ Public Function RelativeSeek(ByVal timespan As TimeSpan, ByVal direction As Inte
    If timestamp > replaylaststamp Then timestamp = replaylaststamp
    If timestamp = replaytimestamp Then
       replayhandle.Set
-      Return pauseflag
+      Return wasplaying
    End If
   
    replaytimestamp = timestamp
@@ -183,7 +183,7 @@ Public Function RelativeSeek(ByVal timespan As TimeSpan, ByVal direction As Inte
 
    replayhandle.Set
 
-   Return pauseflag
+   Return wasplaying
 End Function
 
 Private Sub resetreferencetimes 
