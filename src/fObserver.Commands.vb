@@ -214,7 +214,6 @@ Partial Public Class fObserver
     End Sub
 
     Private Sub mainconnectedinvoked(ByVal result As Integer, ByVal servercontext As Short)
-        ' Eight fields, indexes 0 to 7, since VB array bounds are inclusive.
         Dim values(7) As String
 
         ' Results other than 0, -1 and -2 leave Label7 showing the text set in Button1_Click.
@@ -399,8 +398,6 @@ Partial Public Class fObserver
     End Sub
 
     Private Sub serverconnectedinvoked(ByVal result As Integer, ByVal servercontext As Short)
-        Dim name As String = String.Empty
-
         If mMain.servers(servercontext) Is Nothing = True Then Exit Sub
 
         ' A failed attempt turns the watchdog back on. Only closeservercommander turns it off.
@@ -412,11 +409,6 @@ Partial Public Class fObserver
             mMain.servers(servercontext).online = True
             mMain.servers(servercontext).hasdataactual = True
             mMain.servers(servercontext).hasdataonce = True
-            If mMain.servers(servercontext).firstconnected = True Then
-                If mMain.servers(servercontext) Is Nothing = False Then
-                    name = mMain.servers(servercontext).name
-                End If
-            End If
             mMain.servers(servercontext).firstconnected = True
 
             refreshdevices()
@@ -424,8 +416,6 @@ Partial Public Class fObserver
     End Sub
 
     Private Sub serverdisconnectedinvoked(ByVal clientcontext As Short, ByVal servercontext As Short)
-        Dim name As String = String.Empty
-
         If mMain.servers(servercontext) Is Nothing = True Then Exit Sub
 
         ' Clearing hasdataactual makes servercommandinvoked drop everything except dataset
@@ -433,11 +423,6 @@ Partial Public Class fObserver
         mMain.servers(servercontext).serverwatchdog.Enabled = True
         mMain.servers(servercontext).online = False
         mMain.servers(servercontext).hasdataactual = False
-        If mMain.servers(servercontext).firstconnected = True Then
-            If mMain.servers(servercontext) Is Nothing = False Then
-                name = mMain.servers(servercontext).name
-            End If
-        End If
     End Sub
 
     Private Sub servercommandinvoked(ByVal sender As cMobileCommander, ByVal values() As String, ByVal clientcontext As Short, ByVal servercontext As Short)

@@ -78,7 +78,6 @@ Partial Public Class fObserver
             ' Logout is sent only when a user has signed in (globaluserid above zero). It goes
             ' through the main commander before that commander is closed.
             If globaluserid > 0 Then
-                ' cmdm(3) declares four elements, indexes 0 to 3.
                 Dim cmdm(3) As String
                 cmdm(0) = "user"
                 cmdm(1) = "logout"

@@ -188,7 +188,6 @@ Public Class ucBaseViewer
     Public Sub ExternalDigitalZoom(ByVal inout As Boolean)
         'API per il comando esterno del digital zooming
         If Not IcImageSurface1.visiblecore Then Return
-        ' IIf returns Object, which is narrowed to Integer on assignment.
         digitalzoomvalue = IIf(inout, DIGITALSPEED, -DIGITALSPEED)
         digitalzoom()
     End Sub
