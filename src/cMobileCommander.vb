@@ -52,8 +52,8 @@ Public Class cMobileCommander
     End Property
 
     ''' <summary>
-    ''' Resolves and connects on a worker thread, then raises ConnectStatus with 0 (connected), -1 (name
-    ''' not found) or -2 (refused or no answer).
+    ''' Resolves and connects on a worker thread, then raises ConnectStatus with 0 (connected),
+    ''' -1 (name not found) or -2 (refused or no answer).
     ''' </summary>
     Public Sub Connect(ByVal address As String, ByVal port As Integer, ByVal proxy As String)
         Dim worker As New Thread(Sub() connectcore(address, port))
